@@ -1,0 +1,38 @@
+Namespace Forms.Controls
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class MetroCheckBox
+    Inherits System.Windows.Forms.CheckBox
+
+    'Control overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        RemoveSubscription(Subscription)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'MetroCheckBox
+        '
+        Me.BackColor = System.Drawing.Color.Transparent
+        Me.Size = New System.Drawing.Size(138, 22)
+        Me.UseVisualStyleBackColor = False
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,39 @@
+Namespace Forms.Controls
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class TabberPanel
+    Inherits System.Windows.Forms.Panel
+
+    Friend WithEvents Subscription As MetroBackend.Subscription
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        MetroBackend.RemoveSubscription(Subscription)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        '
+        'TabberPanel
+        '
+        Me.BackColor = System.Drawing.Color.Transparent
+        Me.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class
+End Namespace
