@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.IO
 Imports System.Text
 
-Public Class HTTP
+Partial Public Class HTTP
 
     ''' <summary>
     ''' Type of HTTP request
