@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Module ExtensionMethods
 
-    <EditorBrowsable(EditorBrowsableState.Advanced)>
+    <EditorBrowsable(EditorBrowsableState.Advanced), System.Runtime.CompilerServices.Extension()>
     Public Function IsEmpty(value As String, trim As Boolean) As Boolean
         If value Is Nothing Then Return True
 
@@ -18,17 +18,17 @@ Public Module ExtensionMethods
         Return (value.Length = 0)
     End Function
 
-    <EditorBrowsable(EditorBrowsableState.Advanced)>
+    <EditorBrowsable(EditorBrowsableState.Advanced), System.Runtime.CompilerServices.Extension()>
     Public Function IsEmpty(value As String) As Boolean
         Return IsEmpty(value, False)
     End Function
 
-    <EditorBrowsable(EditorBrowsableState.Advanced)>
+    <EditorBrowsable(EditorBrowsableState.Advanced), System.Runtime.CompilerServices.Extension()>
     Public Function IsNotEmpty(value As String, trim As Boolean) As Boolean
         Return Not IsEmpty(value, trim)
     End Function
 
-    <EditorBrowsable(EditorBrowsableState.Advanced)>
+    <EditorBrowsable(EditorBrowsableState.Advanced), System.Runtime.CompilerServices.Extension()>
     Friend Function IsNotEmpty(value As String) As Boolean
         Return Not IsEmpty(value)
     End Function
@@ -44,13 +44,13 @@ Public Module ExtensionMethods
         End Select
     End Function
 
-    <EditorBrowsable(EditorBrowsableState.Advanced)>
+    <EditorBrowsable(EditorBrowsableState.Advanced), System.Runtime.CompilerServices.Extension()>
     Friend Function ToReadableDate(dateTime As DateTime) As String
         ' Day 22 gives "22nd <month name>, <year>." The month name follows the current culture.
         Return dateTime.Day.ToString & GetDaySuffix(dateTime) & " " & dateTime.ToString("MMMM") & ", " & dateTime.ToString("yyyy") & "."
     End Function
 
-    Friend Function SetupMetroImageContrast(image As Image, Optional contrast As Single = 0.5, Optional brightness As Single = 0.0) As Image
+    <System.Runtime.CompilerServices.Extension()> Friend Function SetupMetroImageContrast(image As Image, Optional contrast As Single = 0.5, Optional brightness As Single = 0.0) As Image
         Return Utility.Image.SetBrightness(image, contrast, brightness)
     End Function
 
@@ -65,7 +65,7 @@ Public Module ExtensionMethods
 
     Private Delegate Sub UiThread_PerformDelegate(form As Form, action As UiThreadActions, ByVal parameters As Object())
 
-    Friend Sub CloseAsync(form As Form)
+    <System.Runtime.CompilerServices.Extension()> Friend Sub CloseAsync(form As Form)
         UiThread_Perform(form, UiThreadActions.Close)
     End Sub
 

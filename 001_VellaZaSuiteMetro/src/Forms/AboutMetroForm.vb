@@ -66,7 +66,7 @@ Public Class AboutMetroForm
     Dim url As String = DirectCast(DirectCast(sender, LinkLabel).Tag, String)
     If url.IsEmpty Then Exit Sub
     Try
-      System.Diagnostics.Process.Start(url)
+      If Environment.OSVersion.Platform = PlatformID.Win32NT Then System.Diagnostics.Process.Start(url) Else System.Diagnostics.Process.Start("xdg-open", url)
     Catch ex As Exception
       ' Show the URL so the user can still reach the site when no browser starts.
       MessageBox.Show("There was a problem launching the system's default browser. Please enter the below URL into a browser to visit it." & vbCrLf & vbCrLf & "  Url: " & url, "View Website", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -121,19 +121,19 @@ Namespace Forms
         End Sub
 
         Private Sub ctxSaveLog_Clipboard_CurrentCategory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxSaveLog_Clipboard_CurrentCategory.Click
-
+            CopyLogToClipboard(GetLogText(False))
         End Sub
 
         Private Sub ctxSaveLog_Clipboard_AllCategories_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxSaveLog_Clipboard_AllCategories.Click
-
+            CopyLogToClipboard(GetLogText(True))
         End Sub
 
         Private Sub ctxSaveLog_Disk_CurrentCategory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxSaveLog_Disk_CurrentCategory.Click
-
+            SaveLogToDisk(GetLogText(False))
         End Sub
 
         Private Sub ctxSaveLog_Disk_AllCategories_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxSaveLog_Disk_AllCategories.Click
-
+            SaveLogToDisk(GetLogText(True))
         End Sub
 
         Private Sub ctxSaveLog_SendToDeveloper_CurrentCategory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxSaveLog_SendToDeveloper_CurrentCategory.Click
@@ -204,6 +204,29 @@ Namespace Forms
             lvwLog.RemoveFirstItem(True, 1)
             lvwLog.RemoveLastItem(True, 1)
             lvwLog.EndUpdate()
+        End Sub
+
+        ''' <summary>
+        ''' One line per entry, oldest first: the entries shown for the current category, or every
+        ''' entry of the log.
+        ''' </summary>
+        Private Function GetLogText(allCategories As Boolean) As String
+            Dim entries As IEnumerable(Of LogEntryProxy) = If(allCategories, appProxy.LogEntries, lvwLog.Items.Cast(Of ListViewItem).Select(Function(item) DirectCast(item.Tag, LogEntryProxy)))
+            Return String.Join(Environment.NewLine, entries.Select(Function(entry) entry.Time.ToString("yyyy-MM-dd HH:mm:ss") & "  " & entry.ToString()))
+        End Function
+
+        ''' <summary>
+        ''' The clipboard takes no empty text, so an empty log leaves it as it was.
+        ''' </summary>
+        Private Sub CopyLogToClipboard(text As String)
+            If text.IsNotEmpty Then Clipboard.SetText(text)
+        End Sub
+
+        Private Sub SaveLogToDisk(text As String)
+            dlgSave.Title = "Save log as..."
+            dlgSave.Filter = "Log Files (*.log)|*.log|Text Files (*.txt)|*.txt"
+            dlgSave.FileName = appProxy.AppName & " Log [" & DateTime.Now.ToString("dd-MMM-yyyy") & "].log"
+            If dlgSave.ShowDialog(Me) = DialogResult.OK Then System.IO.File.WriteAllText(dlgSave.FileName, text)
         End Sub
 #End Region
 

@@ -21,7 +21,7 @@ Public Class ColorRamp : Implements IDisposable
     Public Class ColorChangedEventArgs : Inherits EventArgs
 
 #Region "Private Properties"
-        Private _color As Color = Color.Empty
+        Private _color As System.Drawing.Color = System.Drawing.Color.Empty
         Private _brush As SolidBrush
         Private _direction As Directions = Directions.Forwards
         Private _rampIndex As Int32
@@ -29,7 +29,7 @@ Public Class ColorRamp : Implements IDisposable
 #End Region
 
 #Region "Public Properties"
-        Public ReadOnly Property Color As Color
+        Public ReadOnly Property Color As System.Drawing.Color
             Get
                 Return _color
             End Get
@@ -62,7 +62,7 @@ Public Class ColorRamp : Implements IDisposable
 #End Region
 
 #Region "Constructers"
-        Public Sub New(ByVal color As Color, ByVal brush As SolidBrush, ByVal direction As Directions, ByVal rampIndex As Int32, ByVal rampTotal As Int32)
+        Public Sub New(ByVal color As System.Drawing.Color, ByVal brush As SolidBrush, ByVal direction As Directions, ByVal rampIndex As Int32, ByVal rampTotal As Int32)
             _color = color
             _brush = brush
             _direction = direction
@@ -87,7 +87,7 @@ Public Class ColorRamp : Implements IDisposable
 
 #Region "Private Fields"
     Private WithEvents tmrAnimation As Timer
-    Private _ramp As List(Of Color)
+    Private _ramp As List(Of System.Drawing.Color)
     ''' <summary>
     ''' Starts as an empty list so CreateRamp can call Clear on it without a null check.
     ''' </summary>
@@ -98,9 +98,9 @@ Public Class ColorRamp : Implements IDisposable
     ''' leaves RampBrushes empty until the next CreateRamp.
     ''' </summary>
     Private _createRampBrushes As Boolean
-    Private _backColor As Color = Color.Transparent
-    Private _startColor As Color = Color.Empty
-    Private _endColor As Color = Color.Empty
+    Private _backColor As System.Drawing.Color = System.Drawing.Color.Transparent
+    Private _startColor As System.Drawing.Color = System.Drawing.Color.Empty
+    Private _endColor As System.Drawing.Color = System.Drawing.Color.Empty
     Private _direction As Directions = Directions.Forwards
     ''' <summary>
     ''' Default ramp length; with the 16 ms interval a full forward run raises 31 events over about
@@ -110,8 +110,8 @@ Public Class ColorRamp : Implements IDisposable
 #End Region
 
 #Region "Public Properties"
-    <Category(""), DefaultValue(GetType(List(Of Color)), Nothing), Description(""), Browsable(False)>
-    Public ReadOnly Property Ramp As List(Of Color)
+    <Category(""), DefaultValue(GetType(List(Of System.Drawing.Color)), Nothing), Description(""), Browsable(False)>
+    Public ReadOnly Property Ramp As List(Of System.Drawing.Color)
         Get
             Return _ramp
         End Get
@@ -141,32 +141,32 @@ Public Class ColorRamp : Implements IDisposable
         End Set
     End Property
 
-    <Category(""), DefaultValue(GetType(Color), "Transparent"), Description(""), Browsable(True)>
-    Public Property BackColor As Color
+    <Category(""), DefaultValue(GetType(System.Drawing.Color), "Transparent"), Description(""), Browsable(True)>
+    Public Property BackColor As System.Drawing.Color
         Get
             Return _backColor
         End Get
-        Set(value As Color)
+        Set(value As System.Drawing.Color)
             _backColor = value
         End Set
     End Property
 
-    <Category(""), DefaultValue(GetType(Color), "Empty"), Description(""), Browsable(True)>
-    Public Property StartColor As Color
+    <Category(""), DefaultValue(GetType(System.Drawing.Color), "Empty"), Description(""), Browsable(True)>
+    Public Property StartColor As System.Drawing.Color
         Get
             Return _startColor
         End Get
-        Set(value As Color)
+        Set(value As System.Drawing.Color)
             _startColor = value
         End Set
     End Property
 
-    <Category(""), DefaultValue(GetType(Color), "Empty"), Description(""), Browsable(True)>
-    Public Property EndColor As Color
+    <Category(""), DefaultValue(GetType(System.Drawing.Color), "Empty"), Description(""), Browsable(True)>
+    Public Property EndColor As System.Drawing.Color
         Get
             Return _endColor
         End Get
-        Set(value As Color)
+        Set(value As System.Drawing.Color)
             _endColor = value
         End Set
     End Property
@@ -207,19 +207,19 @@ Public Class ColorRamp : Implements IDisposable
 #Region "Public Methods"
     ''' <summary>
     ''' Rebuilds the ramp by drawing a horizontal gradient one pixel per step and reading the pixels
-    ''' back. Throws ArgumentException for Color.Empty colours or Steps at or below zero.
+    ''' back. Throws ArgumentException for System.Drawing.Color.Empty colours or Steps at or below zero.
     ''' </summary>
     Public Sub CreateRamp()
 
         ' Stops the animation first so no tick reads the lists while they are rebuilt.
         tmrAnimation.Enabled = False
-        If _startColor.Equals(Color.Empty) Then Throw New ArgumentException("StartColor must equal a color and not Color.Empty.", "StartColor")
-        If _endColor.Equals(Color.Empty) Then Throw New ArgumentException("EndColor must equal a color and not Color.Empty.", "EndColor")
+        If _startColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("StartColor must equal a color and not System.Drawing.Color.Empty.", "StartColor")
+        If _endColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("EndColor must equal a color and not System.Drawing.Color.Empty.", "EndColor")
         If _steps <= 0 Then Throw New ArgumentException("Steps must be a positive integer.", "Steps")
         ' Lists are reused when the count already equals Steps and replaced otherwise; either way
         ' they end up holding exactly Steps entries.
         If _ramp Is Nothing OrElse Not _ramp.Count = _steps Then
-            _ramp = New List(Of Color)(_steps)
+            _ramp = New List(Of System.Drawing.Color)(_steps)
             If _createRampBrushes Then _rampBrushes = New List(Of SolidBrush)(_steps)
         Else
             _ramp.Clear()
@@ -227,7 +227,7 @@ Public Class ColorRamp : Implements IDisposable
         End If
         ' Width equals Steps, so pixel x becomes ramp entry x.
         Using ampBitmap As New Bitmap(_steps, 1, Imaging.PixelFormat.Format32bppPArgb)
-            Dim rampColor As Color
+            Dim rampColor As System.Drawing.Color
             Using linGrBrush As New LinearGradientBrush(New RectangleF(0, 0, Steps, ampBitmap.Height), StartColor, EndColor, LinearGradientMode.Horizontal)
                 Using ampGraphics As Graphics = Graphics.FromImage(ampBitmap)
                     ' Painting BackColor first means translucent start or end colours are read
@@ -292,12 +292,12 @@ Public Class ColorRamp : Implements IDisposable
 #End Region
 #Region "Constructors"
     ''' <summary>Initialises a colour ramp.</summary>
-    Public Sub New(ByVal startColor As Color, ByVal endColor As Color, ByVal steps As Integer)
+    Public Sub New(ByVal startColor As System.Drawing.Color, ByVal endColor As System.Drawing.Color, ByVal steps As Integer)
         ' Runs the parameterless constructor first so the list and timer exist before CreateRamp;
         ' the checks repeat CreateRamp's so errors name the constructor parameters.
         MyClass.New()
-        If startColor.Equals(Color.Empty) Then Throw New ArgumentException("startColor must equal a color and not Color.Empty.", "startColor")
-        If endColor.Equals(Color.Empty) Then Throw New ArgumentException("endColor must equal a color and not Color.Empty.", "endColor")
+        If startColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("startColor must equal a color and not System.Drawing.Color.Empty.", "startColor")
+        If endColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("endColor must equal a color and not System.Drawing.Color.Empty.", "endColor")
         If steps <= 0 Then Throw New ArgumentException("Steps must be a positive integer.", "steps")
         Me.StartColor = startColor
         Me.EndColor = endColor
@@ -306,7 +306,7 @@ Public Class ColorRamp : Implements IDisposable
     End Sub
 
     Public Sub New()
-        _ramp = New List(Of Color)
+        _ramp = New List(Of System.Drawing.Color)
         ' A Windows Forms timer, so Tick and ColorChanging run on the thread that owns its message
         ' loop.
         tmrAnimation = New Timer() With {.Interval = 16, .Enabled = False}

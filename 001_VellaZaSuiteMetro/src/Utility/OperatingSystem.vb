@@ -63,7 +63,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows2000 As Boolean?
         Get
             If Not _isWindows2000.HasValue Then _
-                _isWindows2000 = (Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 0)
+                _isWindows2000 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 0)
             Return _isWindows2000
         End Get
     End Property
@@ -71,7 +71,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindowsXp As Boolean?
         Get
             If Not _isWindowsXp.HasValue Then _
-                _isWindowsXp = (Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 1)
+                _isWindowsXp = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 1)
             Return _isWindowsXp
         End Get
     End Property
@@ -79,7 +79,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows2003 As Boolean?
         Get
             If Not _isWindows2003.HasValue Then _
-                _isWindows2003 = (Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 2)
+                _isWindows2003 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 5 AndAlso Environment.OSVersion.Version.Minor = 2)
             Return _isWindows2003
         End Get
     End Property
@@ -87,7 +87,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindowsVista As Boolean?
         Get
             If Not _isWindowsVista.HasValue Then _
-                _isWindowsVista = (Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 0)
+                _isWindowsVista = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 0)
             Return _isWindowsVista
         End Get
     End Property
@@ -95,7 +95,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows7 As Boolean?
         Get
             If Not _isWindows7.HasValue Then _
-                _isWindows7 = (Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 1)
+                _isWindows7 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 1)
             Return _isWindows7
         End Get
     End Property
@@ -103,7 +103,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows8 As Boolean?
         Get
             If Not _isWindows8.HasValue Then _
-                _isWindows8 = (Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 2)
+                _isWindows8 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 2)
             Return _isWindows8
         End Get
     End Property
@@ -111,7 +111,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows81 As Boolean?
         Get
             If Not _isWindows81.HasValue Then _
-                _isWindows81 = (Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 3)
+                _isWindows81 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 6 AndAlso Environment.OSVersion.Version.Minor = 3)
             Return _isWindows81
         End Get
     End Property
@@ -119,7 +119,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows10 As Boolean?
         Get
             If Not _isWindows10.HasValue Then _
-                _isWindows10 = (Environment.OSVersion.Version.Major = 10 AndAlso Environment.OSVersion.Version.Minor = 0)
+                _isWindows10 = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major = 10 AndAlso Environment.OSVersion.Version.Minor = 0)
             Return _isWindows10
         End Get
     End Property
@@ -132,9 +132,9 @@ Public Class OperatingSystem
         Get
             If Not _isWindowsXpOrAbove.HasValue Then
                 If Environment.OSVersion.Version.Major = 5 Then _
-                    _isWindowsXpOrAbove = (Environment.OSVersion.Version.Minor >= 1) _
+                    _isWindowsXpOrAbove = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Minor >= 1) _
                 Else _
-                    _isWindowsXpOrAbove = (Environment.OSVersion.Version.Major > 5)
+                    _isWindowsXpOrAbove = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major > 5)
             End If
             ' The field was set just above, so Value cannot throw; the same holds for the other
             ' OrAbove properties.
@@ -145,7 +145,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindowsVistaOrAbove As Boolean?
         Get
             If Not _isWindowsVistaOrAbove.HasValue Then _
-                _isWindowsVistaOrAbove = (Environment.OSVersion.Version.Major >= 6)
+                _isWindowsVistaOrAbove = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 6)
             Return New Boolean?(_isWindowsVistaOrAbove.Value)
         End Get
     End Property
@@ -157,7 +157,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows7orAbove As Boolean?
         Get
             If Not _isWindows7orAbove.HasValue Then
-                If Environment.OSVersion.Version.Major < 6 Then _
+                If Environment.OSVersion.Platform <> PlatformID.Win32NT OrElse Environment.OSVersion.Version.Major < 6 Then _
                     _isWindows7orAbove = False _
                 Else If Environment.OSVersion.Version.Major = 6 Then _
                     _isWindows7orAbove = (Environment.OSVersion.Version.Minor >= 1) _
@@ -171,7 +171,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows8orAbove As Boolean?
         Get
             If Not _isWindows8orAbove.HasValue Then
-                If Environment.OSVersion.Version.Major < 6 Then _
+                If Environment.OSVersion.Platform <> PlatformID.Win32NT OrElse Environment.OSVersion.Version.Major < 6 Then _
                     _isWindows8orAbove = False _
                 Else If Environment.OSVersion.Version.Major = 6 Then _
                     _isWindows8orAbove = (Environment.OSVersion.Version.Minor >= 2) _
@@ -185,7 +185,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows81orAbove As Boolean?
         Get
             If Not _isWindows81orAbove.HasValue Then
-                If Environment.OSVersion.Version.Major < 6 Then _
+                If Environment.OSVersion.Platform <> PlatformID.Win32NT OrElse Environment.OSVersion.Version.Major < 6 Then _
                     _isWindows81orAbove = False _
                 Else If Environment.OSVersion.Version.Major = 6 Then _
                     _isWindows81orAbove = (Environment.OSVersion.Version.Minor >= 3) _
@@ -199,7 +199,7 @@ Public Class OperatingSystem
     Public Shared ReadOnly Property IsWindows10orAbove As Boolean?
         Get
             If Not _isWindows10orAbove.HasValue Then _
-                _isWindows10orAbove = (Environment.OSVersion.Version.Major >= 10)
+                _isWindows10orAbove = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 10)
             Return New Boolean?(_isWindows10orAbove.Value)
         End Get
     End Property

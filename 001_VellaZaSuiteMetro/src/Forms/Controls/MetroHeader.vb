@@ -85,6 +85,8 @@ Public Class MetroHeader
         End Get
         Set(ByVal value As ContentAlignment)
             MyBase.TextAlign = value
+            ' Mono's Label constructor sets TextAlign before this constructor has made textFormat.
+            If textFormat Is Nothing Then Return
             ' Horizontal position maps to Alignment and vertical position maps to LineAlignment.
             Select Case value
                 Case ContentAlignment.TopLeft : textFormat.Alignment = StringAlignment.Near : textFormat.LineAlignment = StringAlignment.Near

@@ -47,8 +47,10 @@ Public Class WindowSizer
         End If
         ' The grip is rendered once into a 16 by 16 bitmap here and reused on every paint.
         Me.gripBitmap = New Bitmap(16, 16)
-        Dim rend As New System.Windows.Forms.VisualStyles.VisualStyleRenderer(System.Windows.Forms.VisualStyles.VisualStyleElement.Status.Gripper.Normal)
+        ' Without visual styles (classic theme, or Mono) the grip is drawn by ControlPaint instead.
+        Dim rend As System.Windows.Forms.VisualStyles.VisualStyleRenderer = If(System.Windows.Forms.VisualStyles.VisualStyleRenderer.IsSupported, New System.Windows.Forms.VisualStyles.VisualStyleRenderer(System.Windows.Forms.VisualStyles.VisualStyleElement.Status.Gripper.Normal), Nothing)
         Using g As Graphics = Graphics.FromImage(gripBitmap)
+            If rend Is Nothing Then ControlPaint.DrawSizeGrip(g, Color.Transparent, 0, 0, gripBitmap.Width, gripBitmap.Height) Else _
             rend.DrawBackground(g, New Rectangle(0, 0, gripBitmap.Width, gripBitmap.Height))
         End Using
     End Sub
@@ -141,7 +143,7 @@ Public Class WindowSizer
 
     Private Sub WindowSizer_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
         ' Only the left button starts a resize; other buttons are ignored.
-        If e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+        If e.Button <> System.Windows.Forms.MouseButtons.Left OrElse Environment.OSVersion.Platform <> PlatformID.Win32NT Then Exit Sub
 
         ' The control holds the mouse capture after the button press; it is released first so the
         ' form can take over the drag.

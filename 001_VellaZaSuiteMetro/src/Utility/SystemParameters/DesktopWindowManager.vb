@@ -17,14 +17,14 @@ Public Class DesktopWindowManager
     Private Shared propertiesPopulated As Boolean
     Private Shared registryReadFailed As Boolean
 
-    Private Shared _decolorizationColor As Color = SystemColors.ButtonFace
+    Private Shared _decolorizationColor As System.Drawing.Color = SystemColors.ButtonFace
 
     Private Shared _isCompositionEnabled As Boolean
     Private Shared _isAeroPeekEnabled As Boolean
     Private Shared _isWindowColorizationEnabled As Boolean
     Private Shared _isAlwaysHibernateThumbnailsEnabled As Boolean
-    Private Shared _computedColor As Color
-    Private Shared _colorizationColor As Color
+    Private Shared _computedColor As System.Drawing.Color
+    Private Shared _colorizationColor As System.Drawing.Color
     Private Shared _colorizationColorBalance As Integer
 
     ''' <summary>
@@ -58,11 +58,11 @@ Public Class DesktopWindowManager
             _isAlwaysHibernateThumbnailsEnabled = Convert.ToBoolean(key.GetValue("AlwaysHibernateThumbnails"))
             ' Alpha is forced to 255, so any transparency in the stored value is discarded.
             _colorizationColor = _
-                Color.FromArgb(255, ColorTranslator.FromHtml(CStr(key.GetValue("ColorizationColor"))))
+                System.Drawing.Color.FromArgb(255, ColorTranslator.FromHtml(CStr(key.GetValue("ColorizationColor"))))
             _colorizationColorBalance = Convert.ToInt32(key.GetValue("ColorizationColorBalance"))
 
             'Default 'Glass Color'.
-            Dim glassColor As Color = Color.FromArgb(255, 217, 217, 217)
+            Dim glassColor As System.Drawing.Color = System.Drawing.Color.FromArgb(255, 217, 217, 217)
             ' The balance is the percentage of the colorization colour, so the glass gets the
             ' remainder. For example, a balance of 80 gives 20% glass, and a red channel of 0
             ' becomes 0 + 217 * 20 / 100 = 43.4, which rounds to 43. A balance outside 0 to 100
@@ -84,18 +84,18 @@ Public Class DesktopWindowManager
 
         ' This is outside the Try, so an exception from the native call reaches the caller. It
         ' runs even when the registry read has just failed.
-        _computedColor = GetDwm()
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then _computedColor = GetDwm()
     End Sub
 
     ''' <summary>
     '''     Blend colors.  color2Perc is the percentage of color2 that should be blended over color1, from 0 (all color1) to
     '''     100 (all color2).
     ''' </summary>
-    Private Shared Function BlendColor(ByVal color1 As Color, ByVal color2 As Color, ByVal color2Perc As Double) _
-        As Color
+    Private Shared Function BlendColor(ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color, ByVal color2Perc As Double) _
+        As System.Drawing.Color
         If color2Perc < 0 OrElse color2Perc > 100 Then Throw New ArgumentOutOfRangeException("color2Perc")
         Return _
-            Color.FromArgb(CInt(BlendColorChannel(color1.R, color2.R, color2Perc)),
+            System.Drawing.Color.FromArgb(CInt(BlendColorChannel(color1.R, color2.R, color2Perc)),
                            CInt(BlendColorChannel(color1.G, color2.G, color2Perc)),
                            CInt(BlendColorChannel(color1.B, color2.B, color2Perc)))
     End Function
@@ -123,7 +123,7 @@ Public Class DesktopWindowManager
             ColorizationOpaqueBlend As UInteger
     End Structure ' DWMCOLORIZATIONPARAMS
 
-    Public Shared Function GetDwm() As Color
+    Public Shared Function GetDwm() As System.Drawing.Color
         Dim pParams As DWMCOLORIZATIONPARAMS = New DWMCOLORIZATIONPARAMS
 
         ' The entry point is imported by ordinal, not by name.
@@ -136,7 +136,7 @@ Public Class DesktopWindowManager
         Dim g() As Byte = BitConverter.GetBytes(pParams.ColorizationColor >> 8)
         Dim b() As Byte = BitConverter.GetBytes(pParams.ColorizationColor)
 
-        Dim rgb As Color = Color.FromArgb(BitConverter.GetBytes(255)(0), r(0), g(0), b(0))
+        Dim rgb As System.Drawing.Color = System.Drawing.Color.FromArgb(BitConverter.GetBytes(255)(0), r(0), g(0), b(0))
         Return rgb
     End Function
 
@@ -197,7 +197,7 @@ Public Class DesktopWindowManager
     ''' <summary>
     ''' This value comes from the native call, not from the registry.
     ''' </summary>
-    Public Shared ReadOnly Property ComputedColor() As Color
+    Public Shared ReadOnly Property ComputedColor() As System.Drawing.Color
         Get
             If Not propertiesPopulated Then GetProperties()
             Return _computedColor
@@ -207,7 +207,7 @@ Public Class DesktopWindowManager
     ''' <summary>
     '''     Gets the DWM colorization color, without the opaque blend, as a Color.
     ''' </summary>
-    Public Shared ReadOnly Property ColorizationColor() As Color
+    Public Shared ReadOnly Property ColorizationColor() As System.Drawing.Color
         Get
             If Not propertiesPopulated Then GetProperties()
             Return _colorizationColor
@@ -227,7 +227,7 @@ Public Class DesktopWindowManager
     ''' <summary>
     ''' This does not trigger loading and returns the ButtonFace value from the field initializer.
     ''' </summary>
-    Public Shared ReadOnly Property DecolorizationColor() As Color
+    Public Shared ReadOnly Property DecolorizationColor() As System.Drawing.Color
         Get
             Return _decolorizationColor
         End Get

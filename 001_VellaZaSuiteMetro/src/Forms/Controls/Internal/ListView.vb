@@ -7,7 +7,7 @@ Namespace Forms.Controls.Internal
 ''' <summary>
 ''' Represents a Windows list view control.
 ''' </summary>
-Friend Partial Class ListView
+Public Partial Class ListView
     Inherits System.Windows.Forms.ListView
 #Region "Interop"
 #Region "Messages"
@@ -124,6 +124,14 @@ Friend Partial Class ListView
     ''' While a label is being edited, Up and Down move to the neighbouring item and start editing
     ''' it there. On the first or last item the key falls through to the base handling.
     ''' </summary>
+    ''' <summary>
+    ''' Mono's list view never passes WM_LBUTTONDBLCLK to WndProc; its double-click arrives here.
+    ''' </summary>
+    Protected Overrides Sub OnDoubleClick(e As EventArgs)
+        MyBase.OnDoubleClick(e)
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Me.HandleDoubleClickAction(Nothing)
+    End Sub
+
     Protected Overrides Function IsInputKey(keyData As Keys) As Boolean
         If Me.IsEditingLabel AndAlso Me.SelectedItems.Count > 0 Then
             Dim itemIndex = Me.SelectedItems(0).Index
@@ -876,7 +884,13 @@ Friend Partial Class ListView
         ' A width of -2 makes the control size the last column to the remaining width. The padding
         ' is then taken off that width: a fill of 300 with padding 20 gives 280, and a negative
         ' padding widens the column.
-        Me.Columns(Me.Columns.Count - 1).Width = -2
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            Me.Columns(Me.Columns.Count - 1).Width = -2
+        Else
+            ' Mono sizes a -2 column to its header at once and fills the width only at layout.
+            Me.Columns(Me.Columns.Count - 1).Width = Me.ClientSize.Width -
+                Me.Columns.Cast(Of ColumnHeader)().Take(Me.Columns.Count - 1).Sum(Function(c) c.Width)
+        End If
 
         'REDUCE SPACING FROM LAST COLUMN (PADDING)
         If negativePadding <> 0 Then
@@ -1810,6 +1824,7 @@ Friend Partial Class ListView
         Hidden = &H2
         NoHeader = &H4
         Collapsible = &H8
+        CollapsibleOpen = Collapsible
         Focused = &H10
         Selected = &H20
         SubSeted = &H40
@@ -1990,7 +2005,7 @@ Friend Partial Class ListView
     ''' </summary>
     Private Function IsWindowsVistaOrAbove() As Boolean
         If Not Me._isWindowsVistaOrAbove.HasValue Then _
-            Me._isWindowsVistaOrAbove = (Environment.OSVersion.Version.Major >= 6)
+            Me._isWindowsVistaOrAbove = (Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 6)
 
         Return Me._isWindowsVistaOrAbove.Value
     End Function
