@@ -152,17 +152,45 @@ Namespace AppFramework
         End Sub
 
         ''' <summary>
+        ''' Raised on the listener thread when a client has handed over its parameters.
+        ''' </summary>
+        Public Event ParametersReceived(sender As Object, parameters As String())
+
+        ''' <summary>
+        ''' Hands the parameters to the running App whose Port has this Port's name, e.g. from a
+        ''' second start to the first. True when it took them; False when no such Port answered
+        ''' within timeout milliseconds.
+        ''' </summary>
+        Public Function Send(parameters As String(), Optional timeout As Integer = 1000) As Boolean
+            Try
+                Using client As New System.IO.Pipes.NamedPipeClientStream(".", _name, System.IO.Pipes.PipeDirection.Out)
+                    client.Connect(timeout)
+                    Using writer As New System.IO.StreamWriter(client)
+                        writer.Write(String.Join(ControlChars.Lf, If(parameters, New String() {})))
+                    End Using
+                End Using
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
         ''' Keeps the debugger from stepping into this method.
         ''' </summary>
         <Diagnostics.DebuggerStepThrough>
         Private Sub doStart()
             ' Allows at most one server instance, so a second server with the same name cannot be
             ' created while this one exists. Message mode keeps each write as one message.
-            _pipeServer = New IO.Pipes.NamedPipeServerStream(_name, IO.Pipes.PipeDirection.InOut, 1, IO.Pipes.PipeTransmissionMode.Message, IO.Pipes.PipeOptions.Asynchronous)
+            ' Message mode exists on Windows only (Mono elsewhere throws PlatformNotSupportedException), so other platforms use byte mode.
+            _pipeServer = New System.IO.Pipes.NamedPipeServerStream(_name, System.IO.Pipes.PipeDirection.InOut, 1, If(Environment.OSVersion.Platform = PlatformID.Win32NT, System.IO.Pipes.PipeTransmissionMode.Message, System.IO.Pipes.PipeTransmissionMode.Byte), System.IO.Pipes.PipeOptions.Asynchronous)
             Try
                 ' Waits for a single client. Once it connects or the wait fails, the thread ends,
                 ' and no further client is accepted until Start runs again.
                 _pipeServer.WaitForConnection()
+                ' The client's parameters, one per line (see Send); raised on this listener thread.
+                Dim received As String = New System.IO.StreamReader(_pipeServer).ReadToEnd()
+                RaiseEvent ParametersReceived(Me, If(received.Length = 0, New String() {}, received.Split(ControlChars.Lf)))
             Catch ex As Exception
             End Try
         End Sub

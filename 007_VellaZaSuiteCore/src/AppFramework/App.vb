@@ -467,6 +467,7 @@ Namespace AppFramework
             Else
                 _statistics = New AppFramework.Settings.StatisticalSettings(Me)
             End If
+            If Me.Parameters.Contains("nostats") Then _statistics.TrackStatistics = False
 
             If customSettingsType IsNot Nothing Then
                 Me.Settings.Custom = AppFramework.Settings.AppSettings.Load(Of T)(Me)
@@ -767,7 +768,7 @@ Namespace AppFramework
                         If Not wasAlreadyCreated Then pathsCreated.Add(Locations.Path.Languages)
                     End If
 
-                    If _settings.Application.EnablePlugins <> AppFramework.Settings.ApplicationSettings.PluginModes.Disabled Then
+                    If _settings.Application.EnablePlugins <> AppFramework.Settings.ApplicationSettings.PluginModes.None Then
                         Utility.Directory.Create(Locations.Path.Plugins, wasAlreadyCreated)
                         If Not wasAlreadyCreated Then pathsCreated.Add(Locations.Path.Plugins)
                         Utility.Directory.Create(Locations.Path.PluginSettings, wasAlreadyCreated)

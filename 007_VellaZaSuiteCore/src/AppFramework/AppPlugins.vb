@@ -92,7 +92,7 @@ Namespace AppFramework
                     Return Nothing
             End Select
             Select Case appInstance.Serializer
-                Case App.Serializers.Xml
+                Case App.Serializers.MicrosoftXml
                     Return Xml.Load(Of AppPlugins)(fileName)
                 Case App.Serializers.Json
                     Return Serializer.LoadJson(Of AppPlugins)(fileName, Serializer.SerializerOptions.None)
@@ -113,7 +113,7 @@ Namespace AppFramework
                     Exit Sub
             End Select
             Select Case _parent.Serializer
-                Case App.Serializers.Xml
+                Case App.Serializers.MicrosoftXml
                     Xml.Save(Me, _parent.Locations.File.Plugins)
                 Case App.Serializers.Json
                     Serializer.SaveJson(Me, _parent.Locations.File.Plugins, Serializer.SerializerOptions.JsonFormatEnabled)

@@ -11,6 +11,30 @@ Namespace Cryptography
     Public Class Hashing
 
         ''' <summary>
+        ''' The MD5 digest of the file as lower-case hex.
+        ''' </summary>
+        Public Shared Function MD5Hash(fileName As String) As String
+            Using algorithm As HashAlgorithm = MD5.Create()
+                Return FileHash(algorithm, fileName)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' The SHA-256 digest of the file as lower-case hex.
+        ''' </summary>
+        Public Shared Function Sha256Hash(fileName As String) As String
+            Using algorithm As HashAlgorithm = SHA256.Create()
+                Return FileHash(algorithm, fileName)
+            End Using
+        End Function
+
+        Private Shared Function FileHash(algorithm As HashAlgorithm, fileName As String) As String
+            Using stream As New System.IO.FileStream(fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
+                Return BitConverter.ToString(algorithm.ComputeHash(stream)).Replace("-", "").ToLowerInvariant()
+            End Using
+        End Function
+
+        ''' <summary>
         ''' The CRC32 object.
         ''' </summary>
         Public Class Crc32

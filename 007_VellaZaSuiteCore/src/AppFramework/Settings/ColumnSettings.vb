@@ -16,7 +16,7 @@ Namespace AppFramework.Settings
         ''' A stored column pushes its saved values onto its header and takes options as its store
         ''' flags. A header with no stored column is added instead.
         ''' </summary>
-        Public Sub Apply(listView As ListView, options As Column.StoreFlags)
+        Public Sub Apply(listView As Windows.Forms.ListView, options As Column.StoreFlags)
             'make sure that the listview exists
             If listView Is Nothing OrElse listView.IsDisposed = True Then Throw New ArgumentNullException("listView", $"The {NameOf(listView)} ListView is either null (Nothing in Visual Basic), or disposed.")
 
@@ -39,7 +39,7 @@ Namespace AppFramework.Settings
         ''' <summary>
         ''' Only widths are applied and tracked here; alignment is left untouched.
         ''' </summary>
-        Public Sub Apply(listView As ListView)
+        Public Sub Apply(listView As Windows.Forms.ListView)
             Apply(listView, Column.StoreFlags.Metrics)
         End Sub
 
@@ -47,7 +47,7 @@ Namespace AppFramework.Settings
         ''' Every header must have been seen by Apply first, so a column added after Apply makes
         ''' this throw.
         ''' </summary>
-        Public Sub Update(listView As ListView)
+        Public Sub Update(listView As Windows.Forms.ListView)
             'make sure that the listview exists
             If listView Is Nothing OrElse listView.IsDisposed = True Then Throw New ArgumentNullException("listView", $"The {NameOf(listView)} is either null (Nothing in Visual Basic), or disposed.")
 

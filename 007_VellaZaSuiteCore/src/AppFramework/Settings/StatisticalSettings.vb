@@ -165,7 +165,7 @@ Namespace AppFramework.Settings
         ''' </summary>
         Friend Shared Function Load(ByVal fileName As String, serializer As App.Serializers) As StatisticalSettings
             Dim settings As StatisticalSettings
-            If serializer = App.Serializers.Xml Then
+            If serializer = App.Serializers.MicrosoftXml Then
                 settings = IO.File.Xml.Load(Of StatisticalSettings)(fileName)
             ElseIf serializer = App.Serializers.Json Then
                 settings = IO.File.Serializer.LoadJson(Of StatisticalSettings)(fileName)
@@ -195,7 +195,7 @@ Namespace AppFramework.Settings
                     _customItems = Nothing
                     resetCustomItems = True
                 End If
-                If _parent.Serializer = App.Serializers.Xml Then
+                If _parent.Serializer = App.Serializers.MicrosoftXml Then
                     IO.File.Xml.Save(Me, fileName)
                 ElseIf _parent.Serializer = App.Serializers.Json Then
                     IO.File.Serializer.SaveJson(Me, fileName)

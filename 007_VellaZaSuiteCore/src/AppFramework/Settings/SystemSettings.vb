@@ -137,7 +137,7 @@ Namespace AppFramework.Settings
         ''' </summary>
         Friend Shared Function Load(app As App, ByVal fileName As String, serializer As App.Serializers) As SystemSettings
             Dim settings As SystemSettings
-            If serializer = App.Serializers.Xml Then
+            If serializer = App.Serializers.MicrosoftXml Then
                 settings = IO.File.Xml.Load(Of SystemSettings)(fileName)
             ElseIf serializer = App.Serializers.Json Then
                 settings = IO.File.Serializer.LoadJson(Of SystemSettings)(fileName)
@@ -165,7 +165,7 @@ Namespace AppFramework.Settings
             ' still written.
             If _columns IsNot Nothing AndAlso _columns.List.Count = 0 Then _columns.List = New List(Of Column)
             If _properties.Count = 0 Then _properties = Nothing
-            If _parent.Serializer = App.Serializers.Xml Then
+            If _parent.Serializer = App.Serializers.MicrosoftXml Then
                 IO.File.Xml.Save(Me, fileName)
             ElseIf _parent.Serializer = App.Serializers.Json Then
                 IO.File.Serializer.SaveJson(Me, fileName)

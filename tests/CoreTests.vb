@@ -1,0 +1,223 @@
+Imports System.IO
+Imports System.Text
+Imports VellaZa.Suite.Core
+Imports VellaZa.Suite.Core.AppFramework
+Imports VellaZa.Suite.Core.AppFramework.Plugins
+Imports VellaZa.Suite.Core.AppFramework.Settings
+Imports VellaZa.Suite.Core.ExtensionMethods
+
+''' <summary>
+''' A plugin inside this test assembly, for the scan test (the assembly is copied into a Plugins folder).
+''' </summary>
+<Plugin("c0e7a1d2-0000-4000-8000-00000000c0de", "Core Tests Plugin")>
+Public Class CoreTestsPlugin
+    Implements IPlugin
+    Public Function Initialize(app As App, host As PluginHost, plugin As Plugin, settings As Object, reserved As Object) As PluginInitializationResults Implements IPlugin.Initialize
+        Return PluginInitializationResults.OK
+    End Function
+    Public Sub ShuttingDown(sender As Object, e As EventArgs) Implements IPlugin.ShuttingDown
+    End Sub
+End Class
+
+Public Class CoreTestsSettings
+    Public Property Greeting As String = "default"
+    Public Property Count As Integer
+End Class
+
+Public Class CoreTests
+
+    ''' <summary>
+    ''' An App with a name of its own, so its data folder (~/.config/name) is new; removed afterwards.
+    ''' </summary>
+    Private Shared Sub WithApp(action As Action(Of App), Optional args As String() = Nothing, Optional expiry As Date? = Nothing, Optional token As String = Nothing)
+        Dim name As String = "CoreTests-" & Guid.NewGuid().ToString("N")
+        Dim app As New App(name, name, If(args, {"nomutex"}), Nothing, Nothing, expiry, token)
+        Try
+            action(app)
+        Finally
+            app.Dispose()
+            Dim folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), name)
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ParametersReadSwitchesAndValues()
+        Dim parameters As New Parameters({"nomutex", "-Portable", "delay=500", "name=a=b"})
+        Assert.True(parameters.Contains("NOMUTEX"))
+        Assert.True(parameters.Contains("portable"))
+        Assert.True(parameters.DoesNotContain("nopgo"))
+        Assert.Equal("500", parameters.GetValue("delay", "0"))
+        Assert.Equal("a=b", parameters.GetValue("name", ""))
+        Assert.Equal("7", parameters.GetValue("nomutex", "7"))
+        Assert.Equal("7", parameters.GetValue("missing", "7"))
+    End Sub
+
+    <Fact>
+    Public Sub ParametersDoesNotContainAnyOfTheNames()
+        Dim parameters As New Parameters({"nosplash"})
+        Assert.False(parameters.DoesNotContain({"hidesplash", "nosplash"}))
+        Assert.True(parameters.DoesNotContain({"hidesplash", "basicui"}))
+        Assert.True(New Parameters(Nothing).DoesNotContain("nomutex"))
+    End Sub
+
+    <Fact>
+    Public Sub HashesGiveTheKnownDigests()
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, "abc", Encoding.ASCII)
+        Try
+            Assert.Equal("900150983cd24fb0d6963f7d28e17f72", Cryptography.Hashing.MD5Hash(file))
+            Assert.Equal("ba7816bf8f01cfea414140de5dae2223b00361a396177a9cb410ff61f20015ad", Cryptography.Hashing.Sha256Hash(file))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LoadAsImageLeavesTheFileUnlockedAndGivesNothingOnFailure()
+        Dim file = Path.GetTempFileName()
+        Using bitmap As New Bitmap(3, 2)
+            bitmap.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Dim image = file.LoadAsImage()
+        Assert.Equal(New Size(3, 2), image.Size)
+        IO.File.Delete(file)
+        Assert.False(file.ExistsOnDisk())
+        Assert.Null(file.LoadAsImage())
+    End Sub
+
+    <Fact>
+    Public Sub CustomSettingsAreSavedAndLoadedBack()
+        WithApp(Sub(first)
+                    Dim settings = first.Initialize(Of CoreTestsSettings)()
+                    Assert.Equal("default", settings.Greeting)
+                    settings.Greeting = "saved"
+                    settings.Count = 3
+                    first.Settings.Save()
+
+                    Dim second As New App(first.Settings.Application.Name, first.AppId, {"nomutex"})
+                    Try
+                        Dim loaded = second.Initialize(Of CoreTestsSettings)()
+                        Assert.Equal("saved", loaded.Greeting)
+                        Assert.Equal(3, loaded.Count)
+                        Assert.Equal(first.Locations.File.Settings, second.Locations.File.Settings)
+                    Finally
+                        second.Dispose()
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExpiryCheckRefusesAPastDate()
+        WithApp(Sub(app) Assert.Equal(App.States.Expired, app.State), expiry:=New Date(2020, 1, 1))
+        WithApp(Sub(app) Assert.Equal(App.States.Uninitialised, app.State), expiry:=Date.Now.AddYears(1))
+    End Sub
+
+    <Fact>
+    Public Sub PublicKeyTokenCheckRefusesAnUnsignedAssembly()
+        WithApp(Sub(app) Assert.Equal(App.States.InvalidExecutable, app.State), token:="0123456789abcdef")
+    End Sub
+
+    <Fact>
+    Public Sub PluginScanTakesOnlyMatchingFileNames()
+        WithApp(Sub(app)
+                    app.Settings.Application.EnablePlugins = ApplicationSettings.PluginModes.ScanInstantiateInitialize
+                    Dim testAssembly = GetType(CoreTestsPlugin).Assembly.Location
+                    AddHandler app.AppPathsCreated, Sub(sender, e)
+                                                        IO.File.Copy(testAssembly, Path.Combine(app.Locations.Path.Plugins, "Plugin.CoreTests.dll"))
+                                                        ' Same plugin Guid: taken as well, the scan would throw.
+                                                        IO.File.Copy(testAssembly, Path.Combine(app.Locations.Path.Plugins, "Helper.CoreTests.dll"))
+                                                    End Sub
+                    app.Initialize()
+                    Dim plugin = Assert.Single(app.Plugins.List)
+                    Assert.Equal("Plugin.CoreTests.dll", Path.GetFileName(plugin.Path))
+                    Assert.Equal("Core Tests Plugin", plugin.Name)
+                    Assert.Equal(PluginInitializationResults.OK, plugin.InitializationResult)
+                    Assert.Same(plugin, app.Plugins.GetPluginByIPlugin(plugin.IPlugin))
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PortsHandsParametersFromASecondStartToTheFirst()
+        WithApp(Sub(app)
+                    Dim name = "CoreTests-" & Guid.NewGuid().ToString("N")
+                    app.Ports.Mode = Ports.Modes.Private
+                    app.Ports.Name = name
+                    Dim received As String() = Nothing
+                    Dim done As New Threading.ManualResetEventSlim()
+                    AddHandler app.Ports.ParametersReceived, Sub(sender, parameters)
+                                                                 received = parameters
+                                                                 done.Set()
+                                                             End Sub
+                    app.Ports.Start()
+                    Assert.True(New Ports() With {.Name = name}.Send({"a=1", "b"}, 5000))
+                    Assert.True(done.Wait(5000))
+                    Assert.Equal({"a=1", "b"}, received)
+                    Assert.False(New Ports() With {.Name = name & "-none"}.Send({"x"}, 200))
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ThemeEntryAppliesToItsControl()
+        Assert.Equal(13, Theming.BaseControls.ControlPool.List.Count)
+        Dim entry = Theming.BaseControls.ControlPool.List.OfType(Of Theming.BaseControls.Custom.Separator)().Single()
+        Assert.NotNull(entry.BaseImage)
+        entry.CustomColor = Color.Red
+        entry.BackColor = Color.Navy
+        Using control = DirectCast(entry.CreateEditorInstance(New Size(200, 100)), VellaZa.Suite.Controls.Separator)
+            entry.Apply(control)
+            Assert.Equal(Color.Red, control.SeparatorCustomColor)
+            Assert.Equal(Color.Navy, control.BackColor)
+            Assert.Equal(100, control.Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ColumnWidthsAreRememberedAcrossListViews()
+        Dim columns As New ColumnSettings()
+        Dim makeList = Function()
+                           Dim list As New System.Windows.Forms.ListView With {.Name = "lvwItems"}
+                           list.Columns.Add(New ColumnHeader With {.Name = "colName", .Width = 100})
+                           Return list
+                       End Function
+        Using first = makeList()
+            columns.Apply(first)
+            first.Columns(0).Width = 150
+            columns.Update(first)
+        End Using
+        Using second = makeList()
+            columns.Apply(second)
+            Assert.Equal(150, second.Columns(0).Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegisteredFormGetsItsRecordedBoundsBack()
+        WithApp(Sub(app)
+                    app.Initialize()
+                    Using form As New Form With {.Name = "frmTest", .StartPosition = FormStartPosition.Manual, .Location = New Point(10, 20), .Size = New Size(300, 200)}
+                        app.Forms.Register(form, AppForms.RegisterFormOptions.Auto)
+                        form.Show()
+                        form.Bounds = New Rectangle(40, 50, 320, 210)
+                        form.Close()
+                    End Using
+                    Using form As New Form With {.Name = "frmTest", .Size = New Size(300, 200)}
+                        app.Forms.Register(form, AppForms.RegisterFormOptions.Auto)
+                        form.Show()
+                        Assert.Equal(New Rectangle(40, 50, 320, 210), form.Bounds)
+                        form.Close()
+                    End Using
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BackupLocationIsFoundByItemName()
+        Dim backup As New BackupRestoreSettings(Nothing)
+        Dim files As New BackupRestoreSettings.LocationFile("Settings", Nothing, "Settings", "", "Settings.jso", "System.jso")
+        backup.Locations.Add(New BackupRestoreSettings.LocationPath("Data", Nothing, "Plugins", "", "Plugins"))
+        backup.Locations.Add(files)
+        Assert.Same(files, backup.ContainsName("SYSTEM.JSO"))
+        Assert.Null(backup.ContainsName("Log.txt"))
+    End Sub
+
+End Class
