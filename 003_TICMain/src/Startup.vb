@@ -31,6 +31,8 @@ Public Class Startup
         ' The named mutex is owned at creation. createdNew_ is False when another copy already
         ' holds it.
         Dim appMutex As New Threading.Mutex(True, "BQS_THEIMAGECOLLECTOR", createdNew:=createdNew_)
+        ' Mono does not share named mutexes between processes, so elsewhere a locked file decides.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then createdNew_ = TakeInstanceLock()
         ' "nomutex" allows a second copy. The mutex object is still kept and disposed on exit.
         If Parameters.DoesNotContain("nomutex") AndAlso Not createdNew_ Then
             appMutex.Dispose()
@@ -120,6 +122,21 @@ Public Class Startup
             End Try
         End If
         Return Nothing
+    End Function
+
+    Private Shared _instanceLock As Global.System.IO.FileStream
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Shared Function flock(fd As Integer, operation As Integer) As Integer
+    End Function
+
+    ''' <summary>
+    ''' True when no other copy holds the lock file (flock LOCK_EX Or LOCK_NB). The lock goes with
+    ''' the process.
+    ''' </summary>
+    Private Shared Function TakeInstanceLock() As Boolean
+        _instanceLock = New Global.System.IO.FileStream(Global.System.IO.Path.Combine(Global.System.IO.Path.GetTempPath, "BQS_THEIMAGECOLLECTOR.lock"), Global.System.IO.FileMode.OpenOrCreate)
+        Return flock(_instanceLock.SafeFileHandle.DangerousGetHandle.ToInt32, 6) = 0
     End Function
 
     Friend Shared Property ExceptionHandler As PiqueExceptionHandler

@@ -5,7 +5,7 @@ Option Infer Off
 Imports HtmlAgilityPack
 Imports TIC.Main.Plugins
 Imports TIC.Main.Types
-Imports TicHelper = IPack.TicSystem
+Imports TicHelper = Pack.Baseline.Services.IPack.TicSystem
 
 Public Class Flickr
 	Implements IService

@@ -97,7 +97,7 @@ Public Class Gui
     ''' <summary>
     ''' The values match LogEntry.LogEntryType 0 to 2.
     ''' </summary>
-    Friend Enum StatusType
+    Public Enum StatusType
         Information = 0
         Warning = 1
         [Error] = 2

@@ -46,7 +46,7 @@ Namespace Core
                 ' Disconnect military complex
                 For Each currentBot In Bots
                     ' Dispose the event handler
-                    RemoveHandler currentBot.Complete, AddressOf ProcessQueue
+                    RemoveHandler currentBot.Complete, AddressOf DownloadComplete
                     ' Dispose Bot
                     currentBot.Dispose()
                 Next

@@ -34,7 +34,7 @@ Namespace Core
                     Next
                 End If
 
-                If _active Is Nothing Then _activeContainer = Nothing
+                _activeContainer = If(_active Is Nothing, Nothing, Plugins.Handler.List.Find(Function(c) PluginSystem.TIC.Services.IsActive(c.IPack)))
 
                 ' This reads the property, which already returns the new value.
                 Common.Forms.Main.tbrService_NothingSelected.Visible = (Services.Active Is Nothing)

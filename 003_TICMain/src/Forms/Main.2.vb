@@ -95,6 +95,7 @@ Partial Friend Class Main
 		If lvwServices.Items.Count = 0 Then Core.Services.Active = Nothing
 		' Show bots if necessary
 		If Common.Settings.Main.Metrics.BotsOpen Then Common.Forms.ShowBots()
+		If Common.Settings.Main.Metrics.LogOpen Then Common.Forms.ShowLog()
 		' Finish
 		graNoItemsAnimator_Value = graNoItems2.MiddleColor.B
 		' The colour animation runs only if the no-items panel is visible when loading finishes.

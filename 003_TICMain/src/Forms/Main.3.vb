@@ -79,16 +79,16 @@ Partial Friend Class Main
 
         Select Case itemAction
             Case Item.ItemAction.DownloadToCategory
-                If Categories.Active Is Nothing Then
+                If Core.Categories.Active Is Nothing Then
                     Messages.Category_NoneSelected()
                     Return
                 End If
 
                 ' Special categories, whose names start with "[", may have no directory, and then
                 ' the click does nothing without a message.
-                If Categories.Active.Directory.IsEmpty Then
-                    If Not Categories.Active.Name.StartsWith("[") Then ' not a special category (temp, shared, etcetera)
-                        Messages.Category_NoDirectorySpecified(Categories.Active)
+                If Core.Categories.Active.Directory.IsEmpty Then
+                    If Not Core.Categories.Active.Name.StartsWith("[") Then ' not a special category (temp, shared, etcetera)
+                        Messages.Category_NoDirectorySpecified(Core.Categories.Active)
                     End If
                     Return
                 End If
@@ -107,7 +107,7 @@ Partial Friend Class Main
 
                 ' Queued and then processed at once, so a single click starts the transfer.
                 Items.SelectedItem.DownloadFullImage = True
-                Items.SelectedItem.DownloadCategory = Categories.Active
+                Items.SelectedItem.DownloadCategory = Core.Categories.Active
                 Executive.Add(Items.SelectedItem)
                 Executive.ProcessQueue(Nothing)
 
@@ -193,10 +193,10 @@ Partial Friend Class Main
 
 #Region " Context Menus "
     Private Sub ctxCategories_Opening(sender As Object, e As CancelEventArgs) Handles ctxCategories.Opening
-        ctxCategories_OpenFolder.Enabled = (Categories.Active IsNot Nothing AndAlso Categories.Active.DirectoryExists) ' if we have no directory to open -> disable 'open'
-        ctxCategories_Rename.Enabled = (Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
-        ctxCategories_Remove.Enabled = (Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
-        ctxCategories_Edit.Enabled = (Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
+        ctxCategories_OpenFolder.Enabled = (Core.Categories.Active IsNot Nothing AndAlso Core.Categories.Active.DirectoryExists) ' if we have no directory to open -> disable 'open'
+        ctxCategories_Rename.Enabled = (Core.Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
+        ctxCategories_Remove.Enabled = (Core.Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
+        ctxCategories_Edit.Enabled = (Core.Categories.Active IsNot Nothing) ' if we have no item selected disable this menu item
 
     End Sub
 
@@ -206,7 +206,7 @@ Partial Friend Class Main
 
     Private Sub ctxCategories_OpenFolder_Click(sender As Object, e As EventArgs) Handles ctxCategories_OpenFolder.Click
         ' Opens RealDirectory, the same folder whose existence enabled this menu item.
-        If Categories.Active IsNot Nothing Then IO.Directory.Explore(Categories.Active.RealDirectory, False)
+        If Core.Categories.Active IsNot Nothing Then IO.Directory.Explore(Core.Categories.Active.RealDirectory, False)
     End Sub
 
     Private Sub ctxCategories_Rename_Click(sender As Object, e As EventArgs) Handles ctxCategories_Rename.Click
@@ -218,14 +218,14 @@ Partial Friend Class Main
 
     Private Sub ctxCategories_Remove_Click(sender As Object, e As EventArgs) Handles ctxCategories_Remove.Click
         ' The selected row is taken to be the row of the active category.
-        If Categories.Active Is Nothing OrElse Messages.Category_ConfirmRemoval(Categories.Active) <> DialogResult.Yes Then Return
+        If Core.Categories.Active Is Nothing OrElse Messages.Category_ConfirmRemoval(Core.Categories.Active) <> DialogResult.Yes Then Return
 
         ' remove selected item..
         lvwCategories.SelectedItems(0).Remove()
 
-        Categories.List.Remove(Categories.Active)
+        Core.Categories.List.Remove(Core.Categories.Active)
         ' Cleared so the removed category can no longer be used as the download target.
-        Categories.Active = Nothing
+        Core.Categories.Active = Nothing
 
         ' select the last remaining item
         If lvwCategories.Items.Count > 0 Then
@@ -234,11 +234,11 @@ Partial Friend Class Main
         End If
 
         ' Saved only after both the list view and Categories.List have changed.
-        Categories.Save()
+        Core.Categories.Save()
     End Sub
 
     Private Sub ctxCategories_Edit_Click(sender As Object, e As EventArgs) Handles ctxCategories_Edit.Click
-        If Categories.Active Is Nothing Then Return
+        If Core.Categories.Active Is Nothing Then Return
 
         ' Editing opens the same categories dialog as adding, which needs an active category.
         mnuTools_Categories.PerformClick() ' dirty
@@ -302,20 +302,20 @@ Partial Friend Class Main
     End Sub
 
     Private Sub ctxItems_Download_Selected_Click(sender As Object, e As EventArgs) Handles ctxItems_Download_Selected.Click
-        If Categories.Active Is Nothing Then
+        If Core.Categories.Active Is Nothing Then
             Messages.Category_NoneSelected()
             Return
         End If
 
-        If Categories.Active.DirectoryExists = False Then
-            If Not Categories.Active.Name.StartsWith("[") Then ' not a special category (temp, shared, etcetera)
-                Messages.Category_NoDirectorySpecified(Categories.Active)
+        If Core.Categories.Active.DirectoryExists = False Then
+            If Not Core.Categories.Active.Name.StartsWith("[") Then ' not a special category (temp, shared, etcetera)
+                Messages.Category_NoDirectorySpecified(Core.Categories.Active)
                 Return
             End If
         Else
             For Each itemEntry As ListViewItem In lvwItems.SelectedItems
                 Dim currentItem As Item = CType(itemEntry.Tag, Item)
-                currentItem.DownloadCategory = Categories.Active
+                currentItem.DownloadCategory = Core.Categories.Active
                 currentItem.DownloadFullImage = True
                 Executive.Add(currentItem)
             Next itemEntry
@@ -324,19 +324,19 @@ Partial Friend Class Main
     End Sub
 
     Private Sub ctxItems_Download_All_Click(sender As Object, e As EventArgs) Handles ctxItems_Download_All.Click
-        If Categories.Active Is Nothing Then
+        If Core.Categories.Active Is Nothing Then
             Messages.Category_NoneSelected()
             Return
         End If
 
-        If Categories.Active.DirectoryExists = False Then
-            Messages.Category_NoDirectorySpecified(Categories.Active)
+        If Core.Categories.Active.DirectoryExists = False Then
+            Messages.Category_NoDirectorySpecified(Core.Categories.Active)
             Return
         End If
 
         For Each itemEntry As ListViewItem In lvwItems.Items
             Dim currentItem As Item = CType(itemEntry.Tag, Item)
-            currentItem.DownloadCategory = Categories.Active
+            currentItem.DownloadCategory = Core.Categories.Active
             currentItem.DownloadFullImage = True
             Executive.Add(currentItem)
         Next itemEntry
@@ -380,14 +380,14 @@ Partial Friend Class Main
         If lvwItems.SelectedItems.Count = 0 Then Return
 
         Dim currentItem As Item = CType(lvwItems.SelectedItems.Item(0).Tag, Item)
-        Clipboard.SetText(Path.GetFileName(currentItem.FullUrl), TextDataFormat.Text, 4)
+        Clipboard.SetText(Path.GetFileName(currentItem.FullUrl), TextDataFormat.Text)
     End Sub
 
     Private Sub ctxItems_CopyUrl_Click(sender As Object, e As EventArgs) Handles ctxItems_CopyUrl.Click
         If lvwItems.SelectedItems.Count = 0 Then Return
 
         Dim currentItem As Item = CType(lvwItems.SelectedItems.Item(0).Tag, Item)
-        Clipboard.SetText(currentItem.FullUrl, TextDataFormat.Text, 4)
+        Clipboard.SetText(currentItem.FullUrl, TextDataFormat.Text)
     End Sub
 
     Private Sub ctxItems_OpenUrl_Click(sender As Object, e As EventArgs) Handles ctxItems_OpenUrl.Click

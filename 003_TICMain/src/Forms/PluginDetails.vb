@@ -69,6 +69,11 @@ Friend Class PluginDetails
             ' For example, settings present and editable show "Yes, Editable".
             Me.labSettings.Text = If(.Settings Is Nothing, "None", "Yes") & f
             Me.labOptions.Text = CStr(IIf(.Options Is Nothing, "None", "Yes"))
+            ' The pack's file and version, when the caller passes its container.
+            If Me.PluginContainer IsNot Nothing Then
+                Me.labFilename.Text = Me.PluginContainer.FileName
+                Me.labVersion.Text = Me.PluginContainer.Version.ToString
+            End If
             Me.lnkWebsite.Text = If(.Information.ServiceWebsite.IsNotEmpty, .Information.ServiceWebsite, "-")
             Me.lnkWebsite.Enabled = .Information.ServiceWebsite.IsNotEmpty
 

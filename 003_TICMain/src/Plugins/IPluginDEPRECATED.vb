@@ -10,6 +10,9 @@ Namespace Plugins
         All
         Teen
         Adult
+        Safe
+        Moderate
+        Lewd
     End Enum
 
     ''' <summary>

@@ -5,9 +5,16 @@ Namespace Plugins
     ''' ServiceInformation and ServiceFeatures.
     ''' </summary>
     Public Interface IService
+        Inherits IDisposable
+
+        ''' <summary>
+        ''' The kind of service. The services list shows the Booru services.
+        ''' </summary>
+        Enum ServiceType
+            Booru = 0
+        End Enum
 
         Sub Initialize(system As TicSystem, settings As Types.Settings)
-        Sub Dispose()
 
         Function Information() As ServiceInformation
         Function SupportedFeatures() As ServiceFeatures

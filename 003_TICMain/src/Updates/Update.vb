@@ -59,7 +59,7 @@ Friend Class Update
 		' nothing.
 		If Downloader Is Nothing Then
 			' Re-enabled in RunWorkerCompleted whatever the outcome.
-			Forms.Main.mnuHelp_CheckForUpdates.Enabled = False
+			Common.Forms.Main.mnuHelp_CheckForUpdates.Enabled = False
 			WorkerUpdateCheck = New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = False}
 			WorkerUpdateCheck.RunWorkerAsync(quiet)
 		End If
@@ -113,7 +113,7 @@ Friend Class Update
 	''' stores it as unread.
 	''' </summary>
 	Private Shared Sub ShowNewsIfUpdated()
-		Forms.Main.tssNews.Visible = Settings.Main.Gui.LatestNews <> News
+		Common.Forms.Main.tssNews.Visible = Settings.Main.Gui.LatestNews <> News
 		If Settings.Main.Gui.LatestNews <> News Then
 			Settings.Main.Gui.LatestNews = News
 			Settings.Main.Gui.LatestNewsHasBeenRead = False
@@ -220,7 +220,7 @@ Friend Class Update
 		Next
 
 		If updatesAvailable.Count > 0 Then
-			If updatesAvailable.Count > 0 Then Forms.ShowUpdater(updatesAvailable, Update)
+			If updatesAvailable.Count > 0 Then Common.Forms.ShowUpdater(updatesAvailable, Update)
 		Else
 			If quiet = False Then Messages.Update_NoUpdatesAvailable()
 		End If
@@ -239,7 +239,7 @@ Friend Class Update
 	End Sub
 
 	Private Shared Sub WorkerUpdateCheck_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles WorkerUpdateCheck.RunWorkerCompleted
-		Forms.Main.mnuHelp_CheckForUpdates.Enabled = True
+		Common.Forms.Main.mnuHelp_CheckForUpdates.Enabled = True
 	End Sub
 
 #End Region

@@ -91,6 +91,10 @@ Namespace Plugins.TicSystemBackend
 
         Private _list As New List(Of IService)
         ''' <summary>
+        ''' The pack that registered each service.
+        ''' </summary>
+        Private _packs As New Dictionary(Of IService, IPack)
+        ''' <summary>
         ''' Hands out the live list, not a copy. Entries added through it skip the duplicate check
         ''' in Register, and removals take effect here at once.
         ''' </summary>
@@ -121,6 +125,7 @@ Namespace Plugins.TicSystemBackend
 
             ' Add service to collection
             _list.Add(iService)
+            _packs(iService) = iPack
 
             ' Return positive result
             Return True
@@ -156,7 +161,7 @@ Namespace Plugins.TicSystemBackend
             If plugin Is Nothing OrElse Core.Services.Active Is Nothing Then Return False
 
             ' Return result
-            Return plugin.Information.Guid = Core.Services.Active.Information.Guid
+            Return _packs.ContainsKey(Core.Services.Active) AndAlso _packs(Core.Services.Active) Is plugin
 
         End Function
 
