@@ -224,7 +224,7 @@ Public Class Server
     ''' <summary>
     ''' "Name_1.2.3.4.ext" gives Name and version 1.2.3.4 (1.0.0.0 when the name has none). The
     ''' group follows the name: TheImageCollector*/.exe is the application, documentation*,
-    ''' icons*/data*, anything else a plugin.
+    ''' icons*/data* (listed in the Icons group), anything else a plugin.
     ''' </summary>
     Private Shared Function UpdateItem(file As String) As String
         Dim fileName As String = Path.GetFileName(file)

@@ -207,7 +207,8 @@ Class Forms
         If Not Viewer Is Nothing Then Viewer.Close()
         If Not Bots Is Nothing Then Bots.Close()
 
-        If doRestart Then Application.Restart()
+        ' Under Mono a restart from a modal dialog leaves the main message loop running: end it.
+        If doRestart Then Application.Restart() : Application.ExitThread()
     End Sub
 
 End Class

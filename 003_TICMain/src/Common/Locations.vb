@@ -347,7 +347,7 @@ Namespace Common
         If update.FileName.StartsWith("icons", StringComparison.InvariantCultureIgnoreCase) Then
           decompressor.DecompressionDestination = Path.ApplicationDataIcons
         ElseIf update.FileName.StartsWith("data", StringComparison.InvariantCultureIgnoreCase) Then
-          decompressor.DecompressionDestination = Path.ApplicationDataIcons
+          decompressor.DecompressionDestination = Path.ApplicationData
         ElseIf update.FileName.StartsWith("documentation", StringComparison.InvariantCultureIgnoreCase) Then
           decompressor.DecompressionDestination = Path.ApplicationDataDocumentation
         Else

@@ -227,6 +227,8 @@ Class Updater
                             If md5.IsNotEmpty() AndAlso updateItem.Md5 <> md5 Then
                                 updateItem.Status = "Corrupted download."
                                 updateItem.DownloadComplete = False
+                                ' Removed, so the next start does not install it.
+                                VellaZa.Suite.FileSystem.IO.File.Delete(downloadFilename)
 
                                 item.ForeColor = Color.DarkRed
                                 Me.UpdateItemStatus(item)

@@ -72,7 +72,7 @@ Friend Class Update
 		Try
 			Update = VellaZa.Suite.FileSystem.IO.File.Serializer.LoadJson(Of UpdateInformation)(Locations.File.UpdateInformation)
 		Catch ex As Exception
-			Messages.Serialisation_Error("Update.Load", ex.Message)
+			Common.Forms.Main.Invoke(Sub() Messages.Serialisation_Error("Update.Load", ex.Message))
 		End Try
 	End Sub
 
@@ -109,11 +109,11 @@ Friend Class Update
 	End Sub
 
 	''' <summary>
-	''' Shows the news indicator only when the downloaded news differs from the stored text, then
+	''' Shows the news indicator when the downloaded news differs from the stored text or is still unread, then
 	''' stores it as unread.
 	''' </summary>
 	Private Shared Sub ShowNewsIfUpdated()
-		Common.Forms.Main.tssNews.Visible = Settings.Main.Gui.LatestNews <> News
+		Common.Forms.Main.tssNews.Visible = Settings.Main.Gui.LatestNews <> News OrElse Not Settings.Main.Gui.LatestNewsHasBeenRead
 		If Settings.Main.Gui.LatestNews <> News Then
 			Settings.Main.Gui.LatestNews = News
 			Settings.Main.Gui.LatestNewsHasBeenRead = False
@@ -136,7 +136,7 @@ Friend Class Update
 		' A failed download exits before the check date is stamped, so an automatic check retries
 		' next startup.
 		If success = False Then
-			If quiet = False Then Messages.Update_ErrorDownloadingInformation()
+			If quiet = False Then Common.Forms.Main.Invoke(Sub() Messages.Update_ErrorDownloadingInformation())
 			Exit Sub
 		End If
 
@@ -222,7 +222,7 @@ Friend Class Update
 		If updatesAvailable.Count > 0 Then
 			If updatesAvailable.Count > 0 Then Common.Forms.ShowUpdater(updatesAvailable, Update)
 		Else
-			If quiet = False Then Messages.Update_NoUpdatesAvailable()
+			If quiet = False Then Common.Forms.Main.Invoke(Sub() Messages.Update_NoUpdatesAvailable())
 		End If
 
 		' Only automatic checks stamp the date, so manual checks do not push back the schedule.
@@ -230,7 +230,7 @@ Friend Class Update
 			Settings.Main.Network.LastAutoUpdateCheck = DateTime.Now
 		End If
 
-		ShowNewsIfUpdated()
+		Common.Forms.Main.Invoke(Sub() ShowNewsIfUpdated())
 
 	End Sub
 
