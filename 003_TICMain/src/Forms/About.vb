@@ -5,7 +5,7 @@ Namespace Forms
 Friend Class About
 
     Private Sub About_Load(sender As Object, e As EventArgs) Handles Me.Load
-        labVersion.Text = Application.ProductVersion.Substring(0, 4)
+        labVersion.Text = New Version(Application.ProductVersion).ToString(2)
         PopulatePremiumPackList()
     End Sub
 

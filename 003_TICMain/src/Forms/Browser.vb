@@ -9,6 +9,10 @@ Class Browser
         InitializeComponent()
     End Sub
     Private _url As String = ""
+    ' The addresses the window was sent to, for Back and Forward where the WebBrowser keeps no
+    ' history (it has no engine under Mono).
+    Private ReadOnly _history As New List(Of String)
+    Private _historyIndex As Integer = -1
     Public Property Url() As String
         Get
             Return _url
@@ -23,6 +27,13 @@ Class Browser
             ' Assigning Url always navigates, even to the address already shown, so the Go button
             ' also works as a refresh.
             WebBrowser.Navigate(_url)
+            If _historyIndex < 0 OrElse _history(_historyIndex) <> _url Then
+                _history.RemoveRange(_historyIndex + 1, _history.Count - _historyIndex - 1)
+                _history.Add(_url)
+                _historyIndex = _history.Count - 1
+            End If
+            tbrMain_Back.Enabled = WebBrowser.CanGoBack OrElse _historyIndex > 0
+            tbrMain_Forward.Enabled = WebBrowser.CanGoForward OrElse _historyIndex < _history.Count - 1
         End Set
     End Property
 
@@ -30,6 +41,8 @@ Class Browser
     Private Sub Browser_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.Browser32.GetHicon)
         Common.Settings.Main.Metrics.Browser.Apply(Me)
+        ' Mono lays the hosted address box out one pixel wide until its width is set once the form exists.
+        tbrMain_Address.Width = 500
     End Sub
 
     Private Sub Browser_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
@@ -41,10 +54,16 @@ Class Browser
 
 #Region "Browser buttons"
     Private Sub tbrMain_Back_Click(sender As Object, e As EventArgs) Handles tbrMain_Back.Click
-        WebBrowser.GoBack()
+        If Not WebBrowser.GoBack() AndAlso _historyIndex > 0 Then
+            _historyIndex -= 1
+            Url = _history(_historyIndex)
+        End If
     End Sub
     Private Sub tbrMain_Forward_Click(sender As Object, e As EventArgs) Handles tbrMain_Forward.Click
-        WebBrowser.GoForward()
+        If Not WebBrowser.GoForward() AndAlso _historyIndex < _history.Count - 1 Then
+            _historyIndex += 1
+            Url = _history(_historyIndex)
+        End If
     End Sub
     Private Sub tbrMain_GoRefresh_Click(sender As Object, e As EventArgs) Handles tbrMain_GoRefresh.Click
         ' An empty address box is ignored and no navigation starts.
