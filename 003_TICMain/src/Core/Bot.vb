@@ -202,6 +202,8 @@ Namespace Core
 
             ' Ensure we don't already have the file, if we're downloading to a category
             fileIsCached = VellaZa.Suite.FileSystem.IO.File.Exists(localFileName)
+            ' DownloadStarting, which records the file otherwise, does not run for a cached file.
+            If fileIsCached Then Item.LocalFileName = localFileName
 
             ' Download the image
             Try

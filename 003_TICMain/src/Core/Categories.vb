@@ -135,13 +135,13 @@ Namespace Core
             For Each item In items
                 If item.IsDirectory Then
 
-                    If copyType = CopyFileTypes.Copy Then success = FileSystem.IO.Directory.Copy(item, category.Directory, Nothing)
-                    If copyType = CopyFileTypes.Move Then success = FileSystem.IO.Directory.Move(item, category.Directory, Nothing)
+                    If copyType = CopyFileTypes.Copy Then success = FileSystem.IO.Directory.Copy(item, category.RealDirectory, Nothing)
+                    If copyType = CopyFileTypes.Move Then success = FileSystem.IO.Directory.Move(item, category.RealDirectory, Nothing)
                     If success Then result += 1
 
                 ElseIf item.IsFile Then
 
-                    Dim newLocation = IO.Path.Combine(category.Directory, IO.Path.GetFileName(item))
+                    Dim newLocation = IO.Path.Combine(category.RealDirectory, IO.Path.GetFileName(item))
                     ' A file whose name already exists in the category is skipped and not counted,
                     ' so nothing there is overwritten.
                     If Not newLocation.ExistsOnDisk Then

@@ -31,6 +31,7 @@ Namespace Core
         ''' custom rows are shown or thumbnails are queued.
         ''' </summary>
         Friend Shared Function GetItemsForActiveService() As Boolean
+            If Services.Active Is Nothing Then Return False
             Common.Gui.Status($"Getting available items for {Services.Active.Information.Name}...")
 
             Common.Forms.Main.tbrService_Download.Enabled = False
@@ -59,6 +60,8 @@ Namespace Core
                 Return False
             End If
 
+            ' The rows go before their groups: Mono lays out rows of removed groups with no columns.
+            Common.Forms.Main.lvwItems.Items.Clear()
             If Common.Forms.Main.lvwItems.Groups.Count > 0 Then Common.Forms.Main.lvwItems.Groups.Clear()
 
             ' Custom services show text rows in details view, with no thumbnails.
@@ -129,8 +132,8 @@ Namespace Core
                 ' list.
                 PrepareThumbnailImage(item)
 
+                If ThumbnailsImageList Is Nothing Then Exit Sub
                 SyncLock ThumbnailsImageList
-                    If ThumbnailsImageList Is Nothing Then Exit Sub
                     ' The ThumbUrl key links this image to the ListViewItem created below.
                     ThumbnailsImageList.Images.Add(item.ThumbUrl, item.ThumbnailImage)
                 End SyncLock

@@ -314,7 +314,8 @@ Partial Friend Class Main
             End If
         Else
             For Each itemEntry As ListViewItem In lvwItems.SelectedItems
-                Dim currentItem As Item = CType(itemEntry.Tag, Item)
+                Dim currentItem As Item = GetItemViaService(CType(itemEntry.Tag, Item))
+                If currentItem Is Nothing Then Continue For
                 currentItem.DownloadCategory = Core.Categories.Active
                 currentItem.DownloadFullImage = True
                 Executive.Add(currentItem)
@@ -335,7 +336,8 @@ Partial Friend Class Main
         End If
 
         For Each itemEntry As ListViewItem In lvwItems.Items
-            Dim currentItem As Item = CType(itemEntry.Tag, Item)
+            Dim currentItem As Item = GetItemViaService(CType(itemEntry.Tag, Item))
+            If currentItem Is Nothing Then Continue For
             currentItem.DownloadCategory = Core.Categories.Active
             currentItem.DownloadFullImage = True
             Executive.Add(currentItem)
@@ -351,7 +353,8 @@ Partial Friend Class Main
         If dlgFolder.ShowDialog(Me) <> DialogResult.OK Then Return
 
         For Each itemEntry As ListViewItem In lvwItems.SelectedItems
-            Dim currentItem As Item = CType(itemEntry.Tag, Item)
+            Dim currentItem As Item = GetItemViaService(CType(itemEntry.Tag, Item))
+            If currentItem Is Nothing Then Continue For
             ' Each item gets its own temporary category pointing at the chosen folder; it is never
             ' added to Categories.List.
             currentItem.DownloadCategory = New Category("the selected folder") With {.Directory = dlgFolder.SelectedPath}
@@ -368,13 +371,24 @@ Partial Friend Class Main
         ' One temporary category is shared by all items, since they all go to the same folder.
         Dim folderCategory As Category = New Category("the selected folder") With {.Directory = dlgFolder.SelectedPath}
         For Each itemEntry As ListViewItem In lvwItems.Items
-            Dim currentItem As Item = CType(itemEntry.Tag, Item)
+            Dim currentItem As Item = GetItemViaService(CType(itemEntry.Tag, Item))
+            If currentItem Is Nothing Then Continue For
             currentItem.DownloadCategory = folderCategory
             currentItem.DownloadFullImage = True
             Executive.Add(currentItem)
         Next itemEntry
         Executive.ProcessQueue(Nothing)
     End Sub
+
+    ''' <summary>
+    ''' The item as its service resolves it, for services that get their items through GetItem
+    ''' (as the click actions do). Nothing when the service returns nothing usable.
+    ''' </summary>
+    Private Function GetItemViaService(item As Item) As Item
+        Dim itemService As IService = Handler.GetServiceByGuid(item.OwnerPluginGuid)
+        If itemService Is Nothing OrElse Not itemService.SupportedFeatures.GetItemViaPlugin Then Return item
+        Return itemService.GetItem(item)
+    End Function
 
     Private Sub ctxItems_CopyFilename_Click(sender As Object, e As EventArgs) Handles ctxItems_CopyFilename.Click
         If lvwItems.SelectedItems.Count = 0 Then Return
