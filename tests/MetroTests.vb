@@ -195,6 +195,9 @@ Public Class MetroTests
                 ' Declining the restart leaves a Restart button; the host applies Restore.afb when it starts.
                 Assert.True(WaitFor(Function() okay.Text = "Restart", 10))
                 Assert.Equal(BackupRestoreMetroForm.BackupRestoreResults.None, form.BackupRestoreResult)
+                ' The restore thread still posts its last state change: let it end before the form goes.
+                Assert.True(DirectCast(form.GetType().GetField("threadPerform", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form), Threading.Thread).Join(10000))
+                Application.DoEvents()
             End Using
 
             Dim restored As String = Path.Combine(root, "Restored")
