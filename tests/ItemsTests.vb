@@ -151,9 +151,11 @@ Public Class ItemsTests
         Assert.True(File.Exists(Path.Combine(Common.Locations.Path.TemporaryDownloads, "d_th.png")))
     End Sub
 
-    ' T4: Preview Selected downloads the full picture into the cache and shows it in the Viewer.
+    ' T4: Preview Selected downloads the full picture into the cache and shows it in the Viewer,
+    ' whatever the left button does.
     <Fact>
     Public Sub Preview_FullPictureCachedAndShown()
+        Common.Settings.Main.Items.ItemMouseClickLeftAction = Plugins.Item.ItemAction.OpenInBrowser
         ListAndSelect("a.png")
         Dim item = Core.Items.SelectedItem
 

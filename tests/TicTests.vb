@@ -34,7 +34,7 @@ Public Class TicTestService
     End Sub
 
     Public Function Information() As ServiceInformation Implements IService.Information
-        Return New ServiceInformation("Test Service", Nothing, "7E1C2A55-0000-4000-8000-000000000002", Rating.Safe, "http://127.0.0.1/", "", "", "")
+        Return New ServiceInformation("Test Service", New Bitmap(16, 16), "7E1C2A55-0000-4000-8000-000000000002", Rating.Safe, "http://127.0.0.1/", "", "", "")
     End Function
 
     Public Function SupportedFeatures() As ServiceFeatures Implements IService.SupportedFeatures
@@ -340,6 +340,36 @@ Public Class TicMainTests
         Assert.False(Core.Services.PremiumPackInstalled())
         TicTestPack.IsPremium = True
         Assert.True(Core.Services.PremiumPackInstalled())
+    End Sub
+
+    ''' <summary>
+    ''' The main window shown as Startup.Main runs it, on saved settings that ask nothing at start
+    ''' and that change gives; closed (File > Exit) by the caller.
+    ''' </summary>
+    Private Shared Function ShowMain(change As Action(Of Types.Settings)) As Forms.Main
+        Common.Settings.Load()
+        Common.Settings.Main.Startup.FirstTimeRun = False
+        Common.Settings.Main.Notifications.FirstTimeUpdateCheck = True
+        Common.Settings.Main.Startup.CheckForUpdatesDayFrequency = 0
+        change(Common.Settings.Main)
+        Common.Forms.Main = New Forms.Main
+        Common.Forms.Main.Show()
+        Application.DoEvents()
+        Return Common.Forms.Main
+    End Function
+
+    ' T21: boss mode hides the lists and brings them back; the no-items placeholder stays off the
+    ' listed items.
+    <Fact>
+    Public Sub BossMode_TwiceBringsTheItemsBack()
+        Dim main = ShowMain(Sub(settings) settings.Gui.ShowBossButton = True)
+        main.lvwItems.Items.Add("listed")
+        main.mnuBoss.PerformClick()
+        Assert.False(main.lvwItems.Visible)
+        main.mnuBoss.PerformClick()
+        Assert.True(main.lvwItems.Visible)
+        Assert.False(Common.Gui.GraNoItemsVisible)
+        main.mnuFile_Exit.PerformClick()
     End Sub
 
     ' T24: on exit the pack metadata is written and the temporary downloads are removed.

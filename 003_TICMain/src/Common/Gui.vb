@@ -206,7 +206,7 @@ Public Class Gui
         ' A placeholder is shown only for a list that is visible and empty.
         Forms.Main.graNoServices.Visible = (Forms.Main.lvwServices.Visible AndAlso Forms.Main.lvwServices.Items.Count = 0)
         Forms.Main.graNoCategories.Visible = (Forms.Main.lvwCategories.Visible AndAlso Forms.Main.lvwCategories.Items.Count = 0)
-        GraNoItemsVisible = Not (Forms.Main.lvwItems.Visible AndAlso Forms.Main.lvwItems.Items.Count = 0)
+        GraNoItemsVisible = (Forms.Main.lvwItems.Visible AndAlso Forms.Main.lvwItems.Items.Count = 0)
         Forms.Main.tbrService.Visible = Not Forms.Main.tbrService.Visible
         If Forms.Main.lvwServices.Visible Then
             ' The premium menu appears only while the lists are visible and the pack is not

@@ -123,7 +123,7 @@ Namespace Common
 #Region " Updates "
 
         Friend Shared Function Update_FirstTimeAutoCheck() As DialogResult
-            Return Show("Should The Image Collector check for updates now and then automatically?", "Updates", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Return Show("Should The Image Collector check for updates now?" & vbNewLine & vbNewLine & "Whatever the answer, later starts check for updates as often as Tools > Options > Startup > CheckForUpdatesDayFrequency says (in days; 0 turns these checks off).", "Updates", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         End Function
 
         Friend Shared Sub Update_ErrorDownloadingInformation()

@@ -54,7 +54,7 @@ Partial Friend Class Main
 
         ' The list view does not select the row under the pointer for middle or extra buttons, so
         ' that row is selected here before acting. Left clicks, including the ones replayed from
-        ' Enter and from the context menu at 0,0, skip this and act on the current selection.
+        ' Enter at 0,0, skip this and act on the current selection.
         If itemAction <> Item.ItemAction.None AndAlso e.Button <> MouseButtons.Left Then
             Dim lviItem As ListViewItem = lvwItems.GetItemAt(e.Location.X, e.Location.Y)
             If lviItem IsNot Nothing Then
@@ -65,6 +65,13 @@ Partial Friend Class Main
             End If
         End If
 
+        PerformItemAction(itemAction)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the item action on the selected item, for a click and for the context menu.
+    ''' </summary>
+    Private Sub PerformItemAction(itemAction As Item.ItemAction)
         If Items.SelectedItem Is Nothing Then Return
 
         ' Catch events for custom items list
@@ -266,7 +273,7 @@ Partial Friend Class Main
     Private Sub ctxItems_PreviewSelected_Click(sender As Object, e As EventArgs) Handles ctxItems_PreviewSelected.Click
         If lvwItems.SelectedItems.Count = 0 Then Return
 
-        lvwItems_MouseUp(lvwItems, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        PerformItemAction(Item.ItemAction.Preview)
     End Sub
 
     Private Sub ctxItems_ReverseImageSearch_Google_Click(sender As Object, e As EventArgs) Handles ctxItems_ReverseImageSearch_Google.Click
