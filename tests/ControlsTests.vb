@@ -130,6 +130,18 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub GradientPanelShowsADoubledAmpersandAsOne()
+        Using header As New GradientPanel With {.Size = New Size(200, 40), .StartColor = Color.White, .MiddleColor = Color.White,
+                                                .EndColor = Color.White, .Title = "Backup && Restore", .TitleColor = Color.Black},
+              shown As Bitmap = Render(header), expected As Bitmap = SolidImage(200, 40, Color.White)
+            Using g As Graphics = Graphics.FromImage(expected)
+                g.DrawString("Backup & Restore", header.TitleFont, Brushes.Black, header.TitleBodyOffset.X, header.TitleBodyOffset.Y)
+            End Using
+            Assert.True(Enumerable.Range(0, 200 * 40).All(Function(i) shown.GetPixel(i Mod 200, i \ 200) = expected.GetPixel(i Mod 200, i \ 200)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelectItemByTextFallsBackToDefault()
         Using combo As New ComboBoxEx, icon As Bitmap = SolidImage(16, 16, Color.Green)
             combo.Items.Add("Folder", icon)

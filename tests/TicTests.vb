@@ -358,6 +358,22 @@ Public Class TicMainTests
         Return Common.Forms.Main
     End Function
 
+    ' T24: the window opens with the saved splitter distances, also that of a hidden categories
+    ' list, and with both tool strip rows.
+    <Fact>
+    Public Sub MainWindow_SavedLayoutComesBack()
+        Dim main = ShowMain(Sub(settings)
+                                settings.Gui.ShowCategoriesList = False
+                                settings.Metrics.Splitter1Distance = 230
+                                settings.Metrics.Splitter2Distance = 300
+                            End Sub)
+        main.mnuView_Categories.PerformClick()
+        Assert.Equal(230, main.SplitContainer1.SplitterDistance)
+        Assert.Equal(300, main.splitMenus.SplitterDistance)
+        Assert.True(main.ToolStripContainer.TopToolStripPanel.ClientRectangle.Contains(main.tbrService.Bounds))
+        main.mnuFile_Exit.PerformClick()
+    End Sub
+
     ' T21: boss mode hides the lists and brings them back; the no-items placeholder stays off the
     ' listed items.
     <Fact>

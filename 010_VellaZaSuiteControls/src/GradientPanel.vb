@@ -362,6 +362,11 @@ Public Class GradientPanel
         End If
     End Sub
 
+    ''' <summary>
+    ''' The texts treat & as a mnemonic prefix, as a Label does, so "&&" shows as "&".
+    ''' </summary>
+    Private Shared ReadOnly TextFormat As New StringFormat With {.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Hide}
+
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         Dim g As Graphics = e.Graphics
         If _image IsNot Nothing Then g.DrawImage(_image, _imageOffset.X, _imageOffset.Y, _image.Width, _image.Height)
@@ -370,14 +375,14 @@ Public Class GradientPanel
         Dim textWidth As Integer = Math.Max(1, Me.ClientSize.Width - textLeft - 6)
         If Not String.IsNullOrEmpty(_title) Then
             Using brush As New SolidBrush(_titleColor)
-                g.DrawString(_title, _titleFont, brush, textLeft, _titleBodyOffset.Y)
+                g.DrawString(_title, _titleFont, brush, textLeft, _titleBodyOffset.Y, TextFormat)
             End Using
         End If
         If Not String.IsNullOrEmpty(_body) Then
             Dim bodyTop As Integer = _titleBodyOffset.Y + _titleFont.Height + 2
             Using brush As New SolidBrush(_textColor)
                 g.DrawString(_body, Me.Font, brush,
-                             New RectangleF(textLeft, bodyTop, textWidth, Math.Max(1, Me.ClientSize.Height - bodyTop)))
+                             New RectangleF(textLeft, bodyTop, textWidth, Math.Max(1, Me.ClientSize.Height - bodyTop)), TextFormat)
             End Using
         End If
         MyBase.OnPaint(e)

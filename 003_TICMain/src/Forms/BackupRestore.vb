@@ -109,6 +109,10 @@ Friend Class BackupRestore
             Exit Sub
         End Try
 
+        ' Enabled again before Close, which Mono ignores on a disabled form.
+        Me.Enabled = True
+        Me.Cursor = Cursors.Default
+
         If result.Successful Then
             Common.Messages.BackupRestore_BackupSuccessful()
             ' The dialog closes only on success; after a failure it stays open to retry.
@@ -120,9 +124,6 @@ Friend Class BackupRestore
                                objBackup.OutputStandardAsLine.Replace(vbCrLf, ", ").Replace(vbCr, ", ").Replace(vbLf, " , "))
             Common.Messages.BackupRestore_BackupFailed()
         End If
-
-        Me.Enabled = True
-        Me.Cursor = Cursors.Default
 
     End Sub
 

@@ -66,9 +66,8 @@ Partial Friend Class Main
 		End If
 		' Saved metrics are applied after the first-run arrangement.
 		Common.Settings.Main.Metrics.Main.Apply(Me)
-		' Zero or less means no distance was saved, so the designer's default is kept.
-		If Common.Settings.Main.Metrics.Splitter1Distance > 0 Then SplitContainer1.SplitterDistance = Common.Settings.Main.Metrics.Splitter1Distance
-		If Common.Settings.Main.Metrics.Splitter2Distance > 0 Then splitMenus.SplitterDistance = Common.Settings.Main.Metrics.Splitter2Distance
+		' Both tool strip rows keep their room while Mono lays out the window.
+		ToolStripContainer.TopToolStripPanel.MinimumSize = New Size(0, MenuStrip.Height + tbrService.Height)
 		Common.Gui.UpdateNoItemsControlsText()
 		' Initialise the plugin system
 		Core.PluginSystem.Initialize()
@@ -104,6 +103,19 @@ Partial Friend Class Main
 		tmrStartupUpdateCheck.Enabled = True
 	End Sub
 
+	''' <summary>
+	''' The saved splitter distances are set once the window is shown, when its layout has settled.
+	''' </summary>
+	Private Sub Main_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+		' A collapsed categories panel ignores the distance, so it is opened while that is set.
+		Dim categoriesCollapsed As Boolean = splitMenus.Panel2Collapsed
+		splitMenus.Panel2Collapsed = False
+		' Zero or less means no distance was saved, so the designer's default is kept.
+		If Common.Settings.Main.Metrics.Splitter1Distance > 0 Then SplitContainer1.SplitterDistance = Common.Settings.Main.Metrics.Splitter1Distance
+		If Common.Settings.Main.Metrics.Splitter2Distance > 0 Then splitMenus.SplitterDistance = Common.Settings.Main.Metrics.Splitter2Distance
+		splitMenus.Panel2Collapsed = categoriesCollapsed
+	End Sub
+
 	Private Sub Main_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 		lvwServices.AutoSizeLastColumn(20)
 		lvwCategories.AutoSizeLastColumn()
@@ -114,6 +126,7 @@ Partial Friend Class Main
 		' Timers are stopped first so no tick runs while the plugins and settings are torn down.
 		tmrStartupUpdateCheck.Enabled = False
 		tmrGraNoItemsAnimator.Enabled = False
+		icnSystray.Visible = False
 		If Core.PluginSystem.TIC IsNot Nothing AndAlso Core.PluginSystem.TIC.System IsNot Nothing Then
 			' The shutdown flag is set before anything is disposed.
 			Core.PluginSystem.TIC.System._isShuttingDown = True
