@@ -137,25 +137,29 @@ Public Class CoreTests
                 End Sub)
     End Sub
 
+    ' Exit restarts (refused in tests): Mono's Application.Exit quits later tests.
     <Fact>
-    Public Sub PortsHandsParametersFromASecondStartToTheFirst()
+    Public Sub PortsListenWhileTheAppRuns()
         WithApp(Sub(app)
-                    Dim name = "CoreTests-" & Guid.NewGuid().ToString("N")
                     app.Ports.Mode = Ports.Modes.Private
-                    app.Ports.Name = name
-                    Dim received As String() = Nothing
-                    Dim done As New Threading.ManualResetEventSlim()
-                    AddHandler app.Ports.ParametersReceived, Sub(sender, parameters)
-                                                                 received = parameters
-                                                                 done.Set()
-                                                             End Sub
-                    app.Ports.Start()
-                    Assert.True(New Ports() With {.Name = name}.Send({"a=1", "b"}, 5000))
-                    Assert.True(done.Wait(5000))
-                    Assert.Equal({"a=1", "b"}, received)
-                    Assert.False(New Ports() With {.Name = name & "-none"}.Send({"x"}, 200))
+                    app.Ports.Name = app.AppId
+                    app.Initialize()
+                    app.Settings.System.RestartRequired = True
+                    Dim whileRunning As Boolean
+                    Dim form As New Form
+                    AddHandler form.Shown, Sub() form.Close()
+                    AddHandler form.FormClosing, Sub() whileRunning = PortListens(app.AppId)
+                    Assert.Throws(Of NotSupportedException)(Sub() app.Run(form))
+                    Assert.True(whileRunning)
+                    Assert.False(PortListens(app.AppId))
                 End Sub)
     End Sub
+
+    Private Shared Function PortListens(name As String) As Boolean
+        Using client As New IO.Pipes.NamedPipeClientStream(name)
+            Return Record.Exception(Sub() client.Connect(2000)) Is Nothing
+        End Using
+    End Function
 
     <Fact>
     Public Sub ThemeEntryAppliesToItsControl()

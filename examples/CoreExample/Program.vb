@@ -5,7 +5,7 @@ Imports VellaZa.Suite.Metro.Forms
 ''' <summary>
 ''' Runs a VellaZa.Suite.Core App end to end and reports each step on the console.
 ''' Parameters: portable (portable mode), autoclose=ms (closes the window by itself),
-''' expiry=yyyy-MM-dd (an expiry date for App's check), anything else is handed over on a second start.
+''' expiry=yyyy-MM-dd (an expiry date for App's check).
 ''' </summary>
 Module Program
 
@@ -37,10 +37,10 @@ Module Program
             app.Dispose()
             Environment.Exit(2)
         End If
-        ' A running first start answers on the port (Mono's named mutexes do not span processes,
-        ' so State alone does not see it there).
-        If app.State = App.States.AlreadyRunning OrElse app.Ports.Send(args) Then
-            Report("Another instance is running; handed it the parameters through Ports.")
+        ' Where the platform's named mutexes span processes (Mono's do not), a second start sees
+        ' the first one here.
+        If app.State = App.States.AlreadyRunning Then
+            Report($"Another instance is running (State = {app.State}).")
             app.Dispose()
             Return
         End If
@@ -48,7 +48,6 @@ Module Program
         app.Settings.Application.EnablePlugins = ApplicationSettings.PluginModes.ScanInstantiateInitialize
         app.SplashStatus("Starting...")
         AddHandler app.AppPathsCreated, AddressOf App_AppPathsCreated
-        AddHandler app.Ports.ParametersReceived, AddressOf Ports_ParametersReceived
         AddHandler app.ApplicationExit, Sub(sender, e) Report("ApplicationExit raised.")
 
         Dim settings = app.Initialize(Of ExampleSettings)(New Plugins.PluginHost())
@@ -72,6 +71,7 @@ Module Program
         Report($"Systray: icon {If(app.Systray.NotifyIcon IsNot Nothing AndAlso app.Systray.NotifyIcon.Visible, "shown", "missing")} (""{app.Systray.NotifyIcon?.Text}"").")
 
         mainForm = CreateMainForm()
+        AddHandler mainForm.Shown, Sub() Report($"Ports: {app.Ports.Name} listens while the App runs: {PortListens()}")
         app.Logging.Add("Main window created.", Logging.Levels.Debug, "Example")
         If parameters.Contains("autoclose") Then
             Dim closeTimer As New Timer With {.Interval = CInt(parameters.GetValue("autoclose", "3000"))}
@@ -86,6 +86,7 @@ Module Program
         End If
 
         app.Run(mainForm)
+        Report($"Ports: {app.Ports.Name} listens after Exit: {PortListens()}")
 
         Report($"Exit: settings saved {IO.File.Exists(app.Locations.File.Settings)}, statistics saved {IO.File.Exists(app.Locations.File.Statistics)} (launches {app.Statistics.LaunchCount}), log saved {IO.File.Exists(app.Locations.File.Log)}, plugin settings {IO.Directory.GetFiles(app.Locations.Path.PluginSettings).Length} file(s), clean-up removed Temp: {Not IO.Directory.Exists(tempFolder)}")
         app.Dispose()
@@ -101,11 +102,19 @@ Module Program
         IO.File.Copy(source, IO.Path.Combine(app.Locations.Path.Plugins, "Plugin.CoreExample.dll"), True)
     End Sub
 
-    Private Sub Ports_ParametersReceived(sender As Object, parameters As String())
-        Dim text As String = $"Ports: a second start handed over: {String.Join(" ", parameters)}"
-        app.Logging.Add(text, Logging.Levels.Information, "Ports")
-        Report(text)
-    End Sub
+    ''' <summary>
+    ''' Whether the App's Port, a named pipe that Run starts and Exit stops, takes a client.
+    ''' </summary>
+    Private Function PortListens() As Boolean
+        Using client As New IO.Pipes.NamedPipeClientStream(app.Ports.Name)
+            Try
+                client.Connect(2000)
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Using
+    End Function
 
     Private Function CreateMainForm() As Form
         Dim form As New Form With {.Name = "MainForm", .Text = "Core Example", .Size = New Size(640, 420)}

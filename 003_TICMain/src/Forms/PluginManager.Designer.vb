@@ -26,7 +26,6 @@ Partial Class PluginManager
         Me.graHeader = New VellaZa.Suite.Controls.GradientPanel()
         Me.graFooter = New VellaZa.Suite.Controls.GradientPanel()
         Me.tbrMain = New System.Windows.Forms.ToolStrip()
-        Me.tbrMain_Details = New System.Windows.Forms.ToolStripButton()
         Me.tbrMain_Remove = New System.Windows.Forms.ToolStripButton()
         Me.lvwPacks = New VellaZa.Suite.Controls.ListView()
         Me.lvwPacks_Name = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
@@ -76,18 +75,11 @@ Partial Class PluginManager
         'tbrMain
         '
         Me.tbrMain.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
-        Me.tbrMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tbrMain_Details, Me.tbrMain_Remove})
+        Me.tbrMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tbrMain_Remove})
         Me.tbrMain.Location = New System.Drawing.Point(0, 42)
         Me.tbrMain.Name = "tbrMain"
         Me.tbrMain.Size = New System.Drawing.Size(504, 25)
         Me.tbrMain.TabIndex = 1
-        '
-        'tbrMain_Details
-        '
-        Me.tbrMain_Details.Enabled = False
-        Me.tbrMain_Details.Image = My.Resources.about
-        Me.tbrMain_Details.Name = "tbrMain_Details"
-        Me.tbrMain_Details.Text = "Details"
         '
         'tbrMain_Remove
         '
@@ -161,7 +153,6 @@ Partial Class PluginManager
     Friend WithEvents graHeader As VellaZa.Suite.Controls.GradientPanel
     Friend WithEvents graFooter As VellaZa.Suite.Controls.GradientPanel
     Friend WithEvents tbrMain As ToolStrip
-    Friend WithEvents tbrMain_Details As ToolStripButton
     Friend WithEvents tbrMain_Remove As ToolStripButton
     Friend WithEvents lvwPacks As VellaZa.Suite.Controls.ListView
     Friend WithEvents lvwPacks_Name As ColumnHeader

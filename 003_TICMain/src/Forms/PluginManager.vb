@@ -1,7 +1,7 @@
 Namespace Forms
 ''' <summary>
-''' Lists the loaded plugin packs. Details shows the plugin details dialog; Remove marks a pack
-''' so that Handler.ClearUninstalled deletes its file at the next start.
+''' Lists the loaded plugin packs. Remove marks a pack so that Handler.ClearUninstalled deletes
+''' its file at the next start.
 ''' </summary>
 Friend Class PluginManager
 
@@ -20,17 +20,7 @@ Friend Class PluginManager
 
     Private Sub lvwPacks_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvwPacks.SelectedIndexChanged
         Dim container As Plugins.Container = SelectedContainer()
-        tbrMain_Details.Enabled = container IsNot Nothing
         tbrMain_Remove.Enabled = container IsNot Nothing AndAlso Not container.IsMarkedForRemoval
-    End Sub
-
-    Private Sub lvwPacks_DoubleClick(sender As Object, e As EventArgs) Handles lvwPacks.DoubleClick
-        tbrMain_Details.PerformClick()
-    End Sub
-
-    Private Sub tbrMain_Details_Click(sender As Object, e As EventArgs) Handles tbrMain_Details.Click
-        If SelectedContainer() Is Nothing Then Exit Sub
-        Common.Forms.ShowPluginDetails(SelectedContainer())
     End Sub
 
     Private Sub tbrMain_Remove_Click(sender As Object, e As EventArgs) Handles tbrMain_Remove.Click
@@ -65,7 +55,6 @@ Friend Class PluginManager
             lvwPacks.Items.Add(listViewItem)
         Next
         lvwPacks.EndUpdate()
-        tbrMain_Details.Enabled = False
         tbrMain_Remove.Enabled = False
     End Sub
 

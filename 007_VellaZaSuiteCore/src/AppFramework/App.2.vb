@@ -152,30 +152,6 @@ Namespace AppFramework
         End Sub
 
         ''' <summary>
-        ''' Raised on the listener thread when a client has handed over its parameters.
-        ''' </summary>
-        Public Event ParametersReceived(sender As Object, parameters As String())
-
-        ''' <summary>
-        ''' Hands the parameters to the running App whose Port has this Port's name, e.g. from a
-        ''' second start to the first. True when it took them; False when no such Port answered
-        ''' within timeout milliseconds.
-        ''' </summary>
-        Public Function Send(parameters As String(), Optional timeout As Integer = 1000) As Boolean
-            Try
-                Using client As New System.IO.Pipes.NamedPipeClientStream(".", _name, System.IO.Pipes.PipeDirection.Out)
-                    client.Connect(timeout)
-                    Using writer As New System.IO.StreamWriter(client)
-                        writer.Write(String.Join(ControlChars.Lf, If(parameters, New String() {})))
-                    End Using
-                End Using
-                Return True
-            Catch ex As Exception
-                Return False
-            End Try
-        End Function
-
-        ''' <summary>
         ''' Keeps the debugger from stepping into this method.
         ''' </summary>
         <Diagnostics.DebuggerStepThrough>
@@ -188,9 +164,6 @@ Namespace AppFramework
                 ' Waits for a single client. Once it connects or the wait fails, the thread ends,
                 ' and no further client is accepted until Start runs again.
                 _pipeServer.WaitForConnection()
-                ' The client's parameters, one per line (see Send); raised on this listener thread.
-                Dim received As String = New System.IO.StreamReader(_pipeServer).ReadToEnd()
-                RaiseEvent ParametersReceived(Me, If(received.Length = 0, New String() {}, received.Split(ControlChars.Lf)))
             Catch ex As Exception
             End Try
         End Sub
