@@ -38,11 +38,16 @@ Public Class MetroTests
     ''' </summary>
     Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
         Dim until As Date = Date.Now.AddSeconds(seconds)
-        While Not condition() AndAlso Date.Now < until
+        Do
+            Try
+                If condition() Then Return True
+            Catch ex As InvalidOperationException
+                ' A worker thread opened or closed a form while the condition read Application.OpenForms.
+            End Try
             Application.DoEvents()
             Threading.Thread.Sleep(20)
-        End While
-        Return condition()
+        Loop While Date.Now < until
+        Return False
     End Function
 
     ''' <summary>
