@@ -197,6 +197,12 @@ Namespace Forms.Controls.Internal
             If (Me._steps <= 0) Then
                 Throw New ArgumentException("Steps must be a positive integer.", "Steps")
             End If
+            If (Not (Me._rampBrushes) Is Nothing) Then
+                For Each oldBrush As SolidBrush In Me._rampBrushes
+                    oldBrush.Dispose()
+                Next
+                Me._rampBrushes.Clear()
+            End If
             ' The list is only reallocated when the count differs from Steps. Otherwise it is
             ' emptied in place.
             If ((Me._ramp Is Nothing) OrElse (Me._ramp.Count <> Me._steps)) Then
@@ -206,8 +212,8 @@ Namespace Forms.Controls.Internal
                 End If
             Else
                 Me._ramp.Clear()
-                If (Not (Me._rampBrushes) Is Nothing) Then
-                    Me._rampBrushes.Clear()
+                If (Me._createRampBrushes AndAlso (Me._rampBrushes Is Nothing)) Then
+                    Me._rampBrushes = New List(Of SolidBrush)(Me._steps)
                 End If
             End If
             ' One pixel column per step, so column i becomes Ramp(i).
@@ -231,7 +237,7 @@ Namespace Forms.Controls.Internal
                     End If
                 Next
             End Using
-            Me._rampIndex = 0
+            Me._rampIndex = If(Me._direction = Directions.Backwards, (Me._ramp.Count - 1), 0)
         End Sub
 
         ''' <summary>
@@ -280,7 +286,7 @@ Namespace Forms.Controls.Internal
             End If
             ' A brush is passed only when brushes are enabled and both lists have the same length;
             ' otherwise the brush is Nothing.
-            RaiseEvent ColorChanging(Me, New ColorChangedEventArgs(Me.Ramp(Me._rampIndex), If(((Me._createRampBrushes AndAlso (Not Me._rampBrushes Is Nothing)) AndAlso (Me._rampBrushes.Count = Me._ramp.Count)), Me.RampBrushes(Me._rampIndex), Nothing), Me._direction, Me._rampIndex, Me.Ramp.Count, Not Me.tmrAnimation.Enabled))
+            RaiseEvent ColorChanging(Me, New ColorChangedEventArgs(Me.Ramp(Me._rampIndex), If(((Me._createRampBrushes AndAlso (Not Me._rampBrushes Is Nothing)) AndAlso (Me._rampBrushes.Count = Me._ramp.Count)), Me.RampBrushes(Me._rampIndex), Nothing), Me._direction, Me._rampIndex, Me.Ramp.Count, If(Me._direction = Directions.Forwards, (Me._rampIndex >= (Me._ramp.Count - 1)), (Me._rampIndex = 0))))
 
         End Sub
 
@@ -343,7 +349,7 @@ Namespace Forms.Controls.Internal
 
             ''' <summary>
             ''' This is the same instance as the element in RampBrushes, not a copy. ColorRamp
-            ''' disposes it in its own Dispose.
+            ''' disposes it when CreateRamp rebuilds the ramp and in its own Dispose.
             ''' </summary>
             <Browsable(True), Category(""), DefaultValue(GetType(SolidBrush), Nothing), Description("")> Public ReadOnly Property Brush() As SolidBrush
                 Get
