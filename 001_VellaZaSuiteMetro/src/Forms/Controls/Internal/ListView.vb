@@ -534,7 +534,7 @@ Public Partial Class ListView
             Dim itemCount = 1
             For Each item As ListViewItem In Me.Items
                 If Me._alternateLineColor.Equals(Color.Empty) Then
-                    item.BackColor = item.BackColor
+                    item.BackColor = Me.BackColor
                 Else
                     item.BackColor = If(itemCount Mod 2 = 0, Me._alternateLineColor, item.BackColor)
                     itemCount += 1
@@ -669,7 +669,7 @@ Public Partial Class ListView
             item = Me.SelectedItems.Item(0)
         End If
 
-        If Me.SelectedItems.Count <= 0 OrElse Me.SelectedItems(0).Index <= 0 Then Exit Sub
+        If Me.SelectedItems.Count <= 0 OrElse item.Index <= 0 Then Exit Sub
 
         Me.BeginUpdate()
 
@@ -678,7 +678,7 @@ Public Partial Class ListView
         If Me.Groups.Count > 0 AndAlso Me.ShowGroups AndAlso item.Group IsNot Nothing Then
             Dim itmGroup As ListViewGroup = item.Group
             'MODIFY POSITION BASED ON INCREMENT
-            Dim newIndex As Integer = item.Group.Items.IndexOf(item) - 1
+            Dim newIndex As Integer = Math.Max(0, item.Group.Items.IndexOf(item) - 1)
 
             'REMOVE AND RE-ADD THE ITEM
             itmGroup.Items.Remove(item)
@@ -716,7 +716,7 @@ Public Partial Class ListView
             If Me.SelectedItems.Count = 0 Then Exit Sub
             item = Me.SelectedItems.Item(0)
         End If
-        If Me.SelectedItems.Count <= 0 OrElse Me.SelectedItems(0).Index >= Me.Items.Count - 1 Then Exit Sub
+        If Me.SelectedItems.Count <= 0 OrElse item.Index >= Me.Items.Count - 1 Then Exit Sub
 
         'MODIFY POSITION BASED ON INCREMENT
         Dim newIndex As Integer = item.Index + 1
@@ -743,7 +743,7 @@ Public Partial Class ListView
             If Me.SelectedItems.Count = 0 Then Exit Sub
             item = Me.SelectedItems.Item(0)
         End If
-        If Me.SelectedItems.Count <= 0 OrElse Me.SelectedItems(0).Index <= 0 Then Exit Sub
+        If Me.SelectedItems.Count <= 0 OrElse item.Index <= 0 Then Exit Sub
 
         Me.BeginUpdate()
 
@@ -768,7 +768,7 @@ Public Partial Class ListView
             If Me.SelectedItems.Count = 0 Then Exit Sub
             item = Me.SelectedItems.Item(0)
         End If
-        If Me.SelectedItems.Count <= 0 OrElse Me.SelectedItems(0).Index >= Me.Items.Count - 1 Then Exit Sub
+        If Me.SelectedItems.Count <= 0 OrElse item.Index >= Me.Items.Count - 1 Then Exit Sub
 
         Me.BeginUpdate()
 
@@ -989,7 +989,7 @@ Public Partial Class ListView
     ''' there are no items within the collection.
     ''' </summary>
     Public Function GetFirstItem(Of T)() As T
-        Return If(Me.Items.Count > 0, Me.Items.Item(0), Nothing).Tag
+        Return If(Me.Items.Count > 0, Me.Items.Item(0).Tag, Nothing)
     End Function
 
     ''' <summary>
@@ -1005,7 +1005,7 @@ Public Partial Class ListView
     ''' there are no items within the collection.
     ''' </summary>
     Public Function GetLastItem(Of T)() As T
-        Return If(Me.Items.Count > 0, Me.Items(Me.Items.Count - 1), Nothing).Tag
+        Return If(Me.Items.Count > 0, Me.Items(Me.Items.Count - 1).Tag, Nothing)
     End Function
 
     ''' <summary>
@@ -1092,13 +1092,13 @@ Public Partial Class ListView
     End Sub
 
     ''' <summary>
-    ''' The current selection is cleared before the loop. Note that ItemSelections and
+    ''' Except for Inverse, the current selection is cleared before the loop. Note that ItemSelections and
     ''' ItemSelectionModes use different numeric values for All and Inverse, so the two cannot be
     ''' swapped by casting.
     ''' </summary>
     Public Sub SelectItems(mode As ItemSelections)
         If Me.Items.Count = 0 Then Exit Sub
-        If Me.SelectedItems.Count > 0 Then Me.SelectedItems.Clear()
+        If Me.SelectedItems.Count > 0 AndAlso mode <> ItemSelections.Inverse Then Me.SelectedItems.Clear()
 
         Me.BeginUpdate()
         For i = 0 To Me.Items.Count - 1
@@ -1504,7 +1504,7 @@ Public Partial Class ListView
         'ALLOW FOR CROSS-THREADING
         If listviewGroup.ListView.InvokeRequired Then
             Dim d As New SetGroupStateCallBack(AddressOf SetGroupState)
-            Return listviewGroup.ListView.Invoke(d, New Object() {listviewGroup, state})
+            Return CBool(listviewGroup.ListView.Invoke(d, New Object() {listviewGroup, state}))
 
         Else
 
@@ -1520,6 +1520,7 @@ Public Partial Class ListView
                 Return False
             End Try
             lvg.state = state
+            lvg.stateMask = CInt(state Or ListViewGroupState.Collapsed)
             lvg.mask = ListViewGroupMask.State
 
             ' The native group id is used when reflection found one; otherwise the group's
@@ -1579,8 +1580,8 @@ Public Partial Class ListView
                                                         text As String,
                                                         align As HeaderFooterAlign)
 
-    Private Delegate Sub SetGroupStateCallBack(group As ListViewGroup,
-                                        state As ListViewGroupState)
+    Private Delegate Function SetGroupStateCallBack(group As ListViewGroup,
+                                        state As ListViewGroupState) As Boolean
     Private Delegate Sub SetGroupStringCallBack(group As ListViewGroup,
                                                 mask As ListViewGroupMask,
                                                 value As String)
@@ -1752,8 +1753,10 @@ Public Partial Class ListView
 
                     'DATE SORT HANDLING
 
-                    Dim s1_date As Date = s1
-                    Dim s2_date As Date = s2
+                    Dim s1_date As Date
+                    Dim s2_date As Date
+                    Date.TryParse(s1, s1_date)
+                    Date.TryParse(s2, s2_date)
                     result = Date.Compare(s1_date, s2_date)
 
                 End If
@@ -1979,7 +1982,8 @@ Public Partial Class ListView
     End Sub
 
     Public Sub SetIconSpacing(width As Integer, height As Integer)
-        SendMessage(Me.Handle, LVM_SETICONSPACING, width, height)
+        SendMessage(Me.Handle, CUInt(LVM_SETICONSPACING), IntPtr.Zero,
+                    New IntPtr(((height And &HFFFF) << 16) Or (width And &HFFFF)))
     End Sub
 #End Region
 
