@@ -125,6 +125,7 @@ Namespace Forms.Controls
 
                 End Select
 
+                If _backThemeBrush IsNot Nothing Then _backThemeBrush.Dispose()
                 _backThemeBrush = New SolidBrush(_backThemeColor)
                 Invalidate()
                 ' Raised on every assignment, even when the value is unchanged. The
@@ -197,6 +198,7 @@ Namespace Forms.Controls
 
                 End Select
 
+                If _foreThemeBrush IsNot Nothing Then _foreThemeBrush.Dispose()
                 _foreThemeBrush = New SolidBrush(_foreThemeColor)
                 Invalidate()
                 RaiseEvent ForeThemeChanged(Me, New ThemeColorChangedEventArgs(oldTheme, _foreTheme, oldColor, _foreThemeColor))
@@ -292,6 +294,13 @@ Namespace Forms.Controls
                 RemoveHandler _metroForm.WindowActivityChanged, AddressOf MetroBaseControl_WindowActivityChanged
                 If _addedAsFormDragger Then _metroForm.RemoveFormDragger(Me)
             End If
+            _addedAsFormDragger = False
+            _metroForm = Nothing
+        End Sub
+
+        Private Sub MetroBaseControl_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
+            _backThemeBrush.Dispose()
+            _foreThemeBrush.Dispose()
         End Sub
 
         Private Sub MetroBaseControl_BackColorChanged(sender As Object, e As System.EventArgs) Handles Me.BackColorChanged
