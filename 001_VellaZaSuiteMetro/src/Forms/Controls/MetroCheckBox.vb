@@ -162,6 +162,7 @@ Public Class MetroCheckBox
     Private mouseHoveringClicked As Boolean
 
     Private hoverBrush As Brush
+    Private uncheckBrush As SolidBrush
     Friend WithEvents Subscription As MetroBackend.Subscription
     Private WithEvents ColorRamp As ColorRamp
 
@@ -192,6 +193,16 @@ Public Class MetroCheckBox
             RemoveHandler _metroForm.WindowActivityChanged, AddressOf MetroCheckBox_WindowActivityChanged
             _metroForm.RemoveFormDragger(Me)
         End If
+        _metroForm = Nothing
+
+    End Sub
+
+    Private Sub MetroCheckBox_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+
+        If uncheckBrush IsNot Nothing Then
+            uncheckBrush.Dispose()
+            uncheckBrush = Nothing
+        End If
 
     End Sub
 
@@ -202,7 +213,12 @@ Public Class MetroCheckBox
         If Not Me.Checked Then
             mouseHovering = False
             mouseHoveringClicked = True
-            hoverBrush = New SolidBrush(BackColor)
+            If uncheckBrush Is Nothing Then
+                uncheckBrush = New SolidBrush(BackColor)
+            Else
+                uncheckBrush.Color = BackColor
+            End If
+            hoverBrush = uncheckBrush
             Invalidate()
         End If
 
