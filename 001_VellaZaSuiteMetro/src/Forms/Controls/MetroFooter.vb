@@ -108,6 +108,7 @@ Public Class MetroFooter
                 ' so the background colour is kept.
                 Case AccentedColors.BackColor : _themeForeColor = MyBase.BackColor
             End Select
+            If _themeForeColorBrush IsNot Nothing Then _themeForeColorBrush.Dispose()
             _themeForeColorBrush = New SolidBrush(_themeForeColor)
             ' BackColor follows the theme colour so the child buttons sit on the same colour that
             ' OnPaint clears to.
@@ -126,11 +127,12 @@ Public Class MetroFooter
             Return _buttonOkayText
         End Get
         Set(value As String)
+            Dim wasShown As Boolean = _buttonOkayText.IsNotEmpty
             _buttonOkayText = value
             _buttonOkay.Text = _buttonOkayText
             ' Layout is recomputed only when the button has to appear or disappear. Renaming a
             ' button that is already visible keeps the current positions.
-            If (_buttonOkayText.IsNotEmpty AndAlso Not _buttonOkay.Visible) OrElse (_buttonOkayText.IsEmpty AndAlso _buttonOkay.Visible) Then RecalculateButtons()
+            If _buttonOkayText.IsNotEmpty <> wasShown Then RecalculateButtons()
         End Set
     End Property
 
@@ -140,9 +142,10 @@ Public Class MetroFooter
             Return _buttonCancelText
         End Get
         Set(value As String)
+            Dim wasShown As Boolean = _buttonCancelText.IsNotEmpty
             _buttonCancelText = value
             _buttonCancel.Text = _buttonCancelText
-            If (_buttonCancelText.IsNotEmpty AndAlso Not _buttonCancel.Visible) OrElse (_buttonCancelText.IsEmpty AndAlso _buttonCancel.Visible) Then RecalculateButtons()
+            If _buttonCancelText.IsNotEmpty <> wasShown Then RecalculateButtons()
         End Set
     End Property
 
@@ -152,9 +155,10 @@ Public Class MetroFooter
             Return _buttonAuxillaryText
         End Get
         Set(value As String)
+            Dim wasShown As Boolean = _buttonAuxillaryText.IsNotEmpty
             _buttonAuxillaryText = value
             _buttonAuxillary.Text = _buttonAuxillaryText
-            If (_buttonAuxillaryText.IsNotEmpty AndAlso Not _buttonAuxillary.Visible) OrElse (_buttonAuxillaryText.IsEmpty AndAlso _buttonAuxillary.Visible) Then RecalculateButtons()
+            If _buttonAuxillaryText.IsNotEmpty <> wasShown Then RecalculateButtons()
         End Set
     End Property
 
@@ -203,6 +207,11 @@ Public Class MetroFooter
 
 
 #Region " Property Changed Events "
+
+    Private Sub MetroFooter_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If _themeForeColorBrush IsNot Nothing Then _themeForeColorBrush.Dispose()
+        _themeForeColorBrush = Nothing
+    End Sub
 
     ''' <summary>
     ''' FindForm only works once the control is parented, so the host form is picked up here.
