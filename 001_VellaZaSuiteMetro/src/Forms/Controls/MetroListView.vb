@@ -29,7 +29,7 @@ Namespace Forms.Controls
             For Each item As MetroListViewItem In _items
                 e.Graphics.FillRectangle(item._backColorBrush, item.DisplayRectangle)
                 If item.Text.IsNotEmpty Then
-                    TextRenderer.DrawText(e.Graphics, item.Text, Font, item._displayRectangle, item.ForeColor)
+                    TextRenderer.DrawText(e.Graphics, item.Text, Font, item._displayRectangle, item.ForeColor, TextFormatFlags.PreserveGraphicsTranslateTransform)
                 End If
             Next
 
@@ -70,10 +70,15 @@ Namespace Forms.Controls
         End Function
 
         Public Function RemoveItem(item As MetroListViewItem) As Boolean
-            Return _items.Remove(item)
+            Dim removed As Boolean = _items.Remove(item)
+            If removed Then item._backColorBrush.Dispose()
+            Return removed
         End Function
 
         Public Sub ClearItems()
+            For Each item As MetroListViewItem In _items
+                item._backColorBrush.Dispose()
+            Next
             _items.Clear()
         End Sub
 
@@ -95,7 +100,7 @@ Namespace Forms.Controls
             Private _text As String = ""
 
             Private _backColor As Color = Color.Transparent
-            Protected Friend _backColorBrush As SolidBrush = Brushes.Transparent
+            Protected Friend _backColorBrush As SolidBrush = New SolidBrush(Color.Transparent)
             Private _foreColor As Color = MetroBackend.ActiveTheme.Colors.AccentDark
             Private _height As Integer = 14
             Protected Friend _displayRectangle As Rectangle
@@ -122,6 +127,7 @@ Namespace Forms.Controls
                 Set(value As Color)
                     _backColor = value
                     ' A new brush is made on every set. Painting uses the brush, not the colour.
+                    _backColorBrush.Dispose()
                     _backColorBrush = New SolidBrush(_backColor)
                 End Set
             End Property
