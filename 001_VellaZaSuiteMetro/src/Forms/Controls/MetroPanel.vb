@@ -55,6 +55,7 @@ Namespace Forms.Controls
             ' Always fills with the theme's AccentLightest and ignores BackColor. A theme change
             ' repaints it through the subscription.
             e.Graphics.Clear(MetroBackend.ActiveTheme.Colors.AccentLightest)
+            MyBase.OnPaint(e)
         End Sub
 
         Private Sub MetroPanel_HandleCreated(sender As Object, e As EventArgs) Handles Me.HandleCreated
@@ -76,6 +77,8 @@ Namespace Forms.Controls
             If _addedAsFormDragger AndAlso _metroForm IsNot Nothing Then
                 _metroForm.RemoveFormDragger(Me)
             End If
+            _addedAsFormDragger = False
+            _metroForm = Nothing
         End Sub
 
         Private Sub Subscription_PropertyChanged(e As MetroBackend.PropertyChangedEventArgs) Handles Subscription.PropertyChanged
