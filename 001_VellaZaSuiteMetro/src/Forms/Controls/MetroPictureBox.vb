@@ -73,7 +73,7 @@ Namespace Forms.Controls
             If BackColor.Equals(Color.Transparent) Then
                 InvokePaintBackground(Me, e)
             Else
-                e.Graphics.Clear(_foreThemeColor)
+                e.Graphics.Clear(BackColor)
             End If
 
             If _image IsNot Nothing Then
@@ -81,6 +81,7 @@ Namespace Forms.Controls
                 ' larger than the control is clipped.
                 e.Graphics.DrawImage(_imageProcessed, 0, 0, _imageProcessedWidth, _imageProcessedHeight)
             End If
+            MyBase.OnPaint(e)
 
         End Sub
 
@@ -89,7 +90,9 @@ Namespace Forms.Controls
             ' picture.
             If _image Is Nothing Then Return
 
+            Dim oldProcessed As Image = _imageProcessed
             _imageProcessed = Utility.Image.SetBrightness(_image, _imageContrast, _imageBrightness)
+            If oldProcessed IsNot Nothing AndAlso oldProcessed IsNot _image AndAlso oldProcessed IsNot _imageProcessed Then oldProcessed.Dispose()
             _imageProcessedWidth = _imageProcessed.Width
             _imageProcessedHeight = _imageProcessed.Height
         End Sub
