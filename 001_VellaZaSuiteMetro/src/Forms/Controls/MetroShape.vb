@@ -17,6 +17,7 @@ Namespace Forms.Controls
             MyBase.New
             InitializeComponent()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.ResizeRedraw Or ControlStyles.SupportsTransparentBackColor Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer, True)
+            AddHandler Me.Disposed, Sub(s, ev) If backBuffer IsNot Nothing Then backBuffer.Dispose()
 
         End Sub
 
@@ -27,7 +28,9 @@ Namespace Forms.Controls
             End Get
             Set(value As Shapes)
                 _shape = value
-                RecreateBackBuffer(True)
+                If Width > 0 AndAlso Height > 0 Then
+                    RecreateBackBuffer(True)
+                End If
             End Set
         End Property
 
@@ -44,6 +47,13 @@ Namespace Forms.Controls
             End If
         End Sub
 
+        Protected Overrides Sub OnBackColorChanged(e As System.EventArgs)
+            MyBase.OnBackColorChanged(e)
+            If Width > 0 AndAlso Height > 0 AndAlso backBuffer IsNot Nothing Then
+                RecreateBackBuffer(True)
+            End If
+        End Sub
+
         Private Sub RecreateBackBuffer(Optional invalidateAfter As Boolean = False)
             ' The bitmap is reallocated only when the size changes. Otherwise the shape is redrawn
             ' into the existing one.
@@ -52,12 +62,17 @@ Namespace Forms.Controls
                 backBufferHeight = Me.Height
                 ' Premultiplied ARGB keeps the alpha channel, so a transparent BackColor stays
                 ' see-through when the buffer is drawn.
+                If backBuffer IsNot Nothing Then backBuffer.Dispose()
                 backBuffer = New Bitmap(backBufferWidth, backBufferHeight, Imaging.PixelFormat.Format32bppPArgb)
             End If
             ' Only Line has drawing code.
             Select Case _shape
                 Case Shapes.Line
                     Recreate_Line()
+                Case Else
+                    Using g As Graphics = Graphics.FromImage(backBuffer)
+                        g.Clear(BackColor)
+                    End Using
             End Select
 
             If invalidateAfter Then Me.Invalidate()
