@@ -116,7 +116,7 @@ Namespace Forms.Controls
                 ' highlight is drawn.
                 Recalculate(True)
 
-                If MetroForm IsNot Nothing Then
+                If MetroForm IsNot Nothing AndAlso _selectedTab IsNot Nothing Then
                     ' A tab with an empty PanelName changes the selection but leaves the active
                     ' panel alone.
                     If _selectedTab IsNot Nothing AndAlso Not _selectedTab.PanelName.IsEmpty() Then
@@ -262,6 +262,7 @@ Namespace Forms.Controls
                 MyBase.ForeColor = value
                 _foreColor = value
                 ' _foreBrush is used only for enabled tab text in the vertical Zune layout.
+                If _foreBrush IsNot SystemBrushes.ControlText Then _foreBrush.Dispose()
                 _foreBrush = New SolidBrush(_foreColor)
                 Recalculate(True)
             End Set
@@ -417,7 +418,7 @@ Namespace Forms.Controls
             ' the selection.
             For Each currentTab In _tabs
                 If currentTab.Zone.Contains(cursorPoint) Then
-                    If (currentTab.IsVisible OrElse currentTab.IsEnabled) OrElse (currentTab.Text IsNot Nothing AndAlso currentTab.Text.Length > 0) Then
+                    If (currentTab.IsVisible AndAlso currentTab.IsEnabled) AndAlso (currentTab.Text IsNot Nothing AndAlso currentTab.Text.Length > 0) Then
                         If currentTab IsNot SelectedTab Then
                             SelectedTab = currentTab
                         End If
@@ -670,12 +671,12 @@ Namespace Forms.Controls
             If index < 0 Then
                 Return
             End If
-            If Not Tabs(index).IsEnabled OrElse Not Tabs(index).IsVisible Then
+            While Not Tabs(index).IsEnabled OrElse Not Tabs(index).IsVisible
                 index -= 1
                 If index < 0 Then
                     Return
                 End If
-            End If
+            End While
             SelectedTab = Tabs(index)
         End Sub
 
