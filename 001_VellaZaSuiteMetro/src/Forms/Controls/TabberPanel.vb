@@ -63,10 +63,10 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Image)
             _watermarkImage = value
-            ' Only the processed copy is drawn. Here it gets contrast and brightness but no alpha,
-            ' so alpha applies only after WatermarkImageAlpha is set.
+            ' Only the processed copy is drawn: alpha first, then contrast and brightness.
             If _watermarkImage IsNot Nothing Then
-                _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImage, _watermarkImageContrast, _watermarkImageBrightness)
+                _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
+                _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
             Else
                 _watermarkImageProcessed = Nothing
             End If
@@ -98,9 +98,8 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Single)
             _watermarkImageContrast = value
-            ' This rebuilds from the original image, so an earlier alpha adjustment is not carried
-            ' over.
-            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImage, _watermarkImageContrast, _watermarkImageBrightness)
+            _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
+            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
             Invalidate()
         End Set
     End Property
@@ -113,7 +112,8 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Single)
             _watermarkImageBrightness = value
-            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImage, _watermarkImageContrast, _watermarkImageBrightness)
+            _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
+            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
             Invalidate()
         End Set
     End Property
