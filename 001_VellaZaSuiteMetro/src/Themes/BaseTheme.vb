@@ -67,13 +67,14 @@ Public MustInherit Class BaseTheme
     '''</summary>
     Public Sub AnimateToAccent(destinationColor As Color, Optional steps As Integer = 92)
 
-        ' Steps is applied only when the ramp is created. Later calls reuse the same ramp and keep
-        ' the step count from the first call, whatever value they pass.
+        ' Steps is applied on every call. Later calls reuse the same ramp but use the step count
+        ' they pass.
         If colorRamp Is Nothing Then
             colorRamp = New ColorRamp With {.Steps = steps}
         Else
             colorRamp.StopAnimation()
         End If
+        colorRamp.Steps = steps
         ' The fade starts from the current Colors.Accent. A call made mid-fade therefore continues
         ' from the partly blended colour instead of jumping back to an earlier start.
         colorRamp.StartColor = Colors.Accent
@@ -192,9 +193,11 @@ Public MustInherit Class BaseTheme
                 Glyph = Color.Black
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.Accent)
                 BaseTheme.Brushes.Accent = New SolidBrush(_accent)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.Accent)
                 BaseTheme.Pens.Accent = New Pen(_accent)
 
                 ' These variants are computed from _accent, so they must come after the field is
@@ -256,9 +259,11 @@ Public MustInherit Class BaseTheme
                 _accentLight = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentLight)
                 BaseTheme.Brushes.AccentLight = New SolidBrush(_accentLight)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentLight)
                 BaseTheme.Pens.AccentLight = New Pen(_accentLight)
 
             End Set
@@ -276,9 +281,11 @@ Public MustInherit Class BaseTheme
                 _accentLightLight = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentLightLight)
                 BaseTheme.Brushes.AccentLightLight = New SolidBrush(_accentLightLight)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentLightLight)
                 BaseTheme.Pens.AccentLightLight = New Pen(_accentLightLight)
 
             End Set
@@ -296,9 +303,11 @@ Public MustInherit Class BaseTheme
                 _accentLightest = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentLightest)
                 BaseTheme.Brushes.AccentLightest = New SolidBrush(_accentLightest)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentLightest)
                 BaseTheme.Pens.AccentLightest = New Pen(_accentLightest)
 
             End Set
@@ -316,9 +325,11 @@ Public MustInherit Class BaseTheme
                 _accentDark = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentDark)
                 BaseTheme.Brushes.AccentDark = New SolidBrush(_accentDark)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentDark)
                 BaseTheme.Pens.AccentDark = New Pen(_accentDark)
 
             End Set
@@ -337,9 +348,11 @@ Public MustInherit Class BaseTheme
                 _accentDarkDark = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentDarkDark)
                 BaseTheme.Brushes.AccentDarkDark = New SolidBrush(_accentDarkDark)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentDarkDark)
                 BaseTheme.Pens.AccentDarkDark = New Pen(_accentDarkDark)
 
             End Set
@@ -357,9 +370,11 @@ Public MustInherit Class BaseTheme
                 _accentContrast = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentContrast)
                 BaseTheme.Brushes.AccentContrast = New SolidBrush(_accentContrast)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentContrast)
                 BaseTheme.Pens.AccentContrast = New Pen(_accentContrast)
 
             End Set
@@ -377,9 +392,11 @@ Public MustInherit Class BaseTheme
                 _accentDisabled = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentDisabled)
                 BaseTheme.Brushes.AccentDisabled = New SolidBrush(_accentDisabled)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentDisabled)
                 BaseTheme.Pens.AccentDisabled = New Pen(_accentDisabled)
 
             End Set
@@ -397,9 +414,11 @@ Public MustInherit Class BaseTheme
                 _accentText = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentText)
                 BaseTheme.Brushes.AccentText = New SolidBrush(_accentText)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentText)
                 BaseTheme.Pens.AccentText = New Pen(_accentText)
 
             End Set
@@ -417,9 +436,11 @@ Public MustInherit Class BaseTheme
                 _accentGreyText = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.AccentGreyText)
                 BaseTheme.Brushes.AccentGreyText = New SolidBrush(_accentGreyText)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.AccentGreyText)
                 BaseTheme.Pens.AccentGreyText = New Pen(_accentGreyText)
 
             End Set
@@ -442,9 +463,11 @@ Public MustInherit Class BaseTheme
                 _control = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.Control)
                 BaseTheme.Brushes.Control = New SolidBrush(_control)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.Control)
                 BaseTheme.Pens.Control = New Pen(_control)
 
             End Set
@@ -463,9 +486,11 @@ Public MustInherit Class BaseTheme
                 _controlLight = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlLight)
                 BaseTheme.Brushes.ControlLight = New SolidBrush(_controlLight)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlLight)
                 BaseTheme.Pens.ControlLight = New Pen(_controlLight)
 
             End Set
@@ -483,9 +508,11 @@ Public MustInherit Class BaseTheme
                 _controlLightLight = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlLightLight)
                 BaseTheme.Brushes.ControlLightLight = New SolidBrush(_controlLightLight)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlLightLight)
                 BaseTheme.Pens.ControlLightLight = New Pen(_controlLightLight)
 
             End Set
@@ -503,9 +530,11 @@ Public MustInherit Class BaseTheme
                 _controlDark = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlDark)
                 BaseTheme.Brushes.ControlDark = New SolidBrush(_controlDark)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlDark)
                 BaseTheme.Pens.ControlDark = New Pen(_controlDark)
 
             End Set
@@ -523,9 +552,11 @@ Public MustInherit Class BaseTheme
                 _controlDarkDark = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlDarkDark)
                 BaseTheme.Brushes.ControlDarkDark = New SolidBrush(_controlDarkDark)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlDarkDark)
                 BaseTheme.Pens.ControlDarkDark = New Pen(_controlDarkDark)
 
             End Set
@@ -543,9 +574,11 @@ Public MustInherit Class BaseTheme
                 _controlText = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlText)
                 BaseTheme.Brushes.ControlText = New SolidBrush(_controlText)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlText)
                 BaseTheme.Pens.ControlText = New Pen(_controlText)
 
             End Set
@@ -563,9 +596,11 @@ Public MustInherit Class BaseTheme
                 _controlGreyText = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.ControlGreyText)
                 BaseTheme.Brushes.ControlGreyText = New SolidBrush(_controlGreyText)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.ControlGreyText)
                 BaseTheme.Pens.ControlGreyText = New Pen(_controlGreyText)
 
             End Set
@@ -583,14 +618,20 @@ Public MustInherit Class BaseTheme
                 _glyph = value
 
                 ' Dependant Brushes
+                DisposeOld(BaseTheme.Brushes.Glyph)
                 BaseTheme.Brushes.Glyph = New SolidBrush(_glyph)
 
                 ' Dependant Pens
+                DisposeOld(BaseTheme.Pens.Glyph)
                 BaseTheme.Pens.Glyph = New Pen(_glyph)
 
             End Set
         End Property
         Private _glyph As Color = Color.Empty
+
+        Private Shared Sub DisposeOld(item As IDisposable)
+            If item IsNot Nothing Then item.Dispose()
+        End Sub
 
     End Class
 
