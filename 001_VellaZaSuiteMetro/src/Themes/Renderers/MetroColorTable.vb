@@ -145,9 +145,9 @@ Namespace Themes.Renderers
 
                 'ToolBar BorderColor
                 _menuBorder = .Accent
-                ' This is the only value in the block not taken from the theme or system colours.
+                ' The menu strip begin is taken from the theme like the rest of the block.
                 ' The gradient ends in the 252 grey set earlier.
-                _menuStripGradientBegin = Color.GreenYellow
+                _menuStripGradientBegin = .AccentLightest
 
                 _menuItemBorder = .Accent
 
