@@ -71,8 +71,6 @@ Namespace Themes.Renderers
 
         Protected Overrides Sub OnRenderToolStripStatusLabelBackground(ByVal e As ToolStripItemRenderEventArgs)
 
-            ' Clear fills the whole clip region first, and the base renderer then paints over it.
-            e.Graphics.Clear(Color.Aqua)
             MyBase.OnRenderToolStripStatusLabelBackground(e)
 
         End Sub
@@ -130,7 +128,7 @@ Namespace Themes.Renderers
             If TypeOf e.ToolStrip Is ContextMenuStrip OrElse TypeOf e.ToolStrip Is ToolStripDropDownMenu Then
 
                 'ColorizeSeparator
-                e.Graphics.DrawLine(ActiveTheme.Pens.AccentLight, 0, e.Item.Bounds.Top, e.ToolStrip.Width, e.Item.Bounds.Top)
+                e.Graphics.DrawLine(ActiveTheme.Pens.AccentLight, 0, 0, e.ToolStrip.Width, 0)
 
             End If
 
@@ -161,14 +159,12 @@ Namespace Themes.Renderers
 
         Protected Overrides Sub OnRenderStatusStripSizingGrip(ByVal e As ToolStripRenderEventArgs)
 
-            e.Graphics.Clear(Color.Firebrick)
             MyBase.OnRenderStatusStripSizingGrip(e)
 
         End Sub
 
         Protected Overrides Sub OnRenderLabelBackground(ByVal e As ToolStripItemRenderEventArgs)
 
-            e.Graphics.Clear(Color.ForestGreen)
             MyBase.OnRenderLabelBackground(e)
 
         End Sub
@@ -187,7 +183,6 @@ Namespace Themes.Renderers
         End Sub
 
         Protected Overrides Sub OnRenderDropDownButtonBackground(ByVal e As ToolStripItemRenderEventArgs)
-            e.Graphics.Clear(Color.Black)
             MyBase.OnRenderDropDownButtonBackground(e)
 
         End Sub
