@@ -216,6 +216,10 @@ Public Class ColorRamp : Implements IDisposable
         If _startColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("StartColor must equal a color and not System.Drawing.Color.Empty.", "StartColor")
         If _endColor.Equals(System.Drawing.Color.Empty) Then Throw New ArgumentException("EndColor must equal a color and not System.Drawing.Color.Empty.", "EndColor")
         If _steps <= 0 Then Throw New ArgumentException("Steps must be a positive integer.", "Steps")
+        For Each oldBrush As SolidBrush In _rampBrushes
+            oldBrush.Dispose()
+        Next
+        _rampBrushes.Clear()
         ' Lists are reused when the count already equals Steps and replaced otherwise; either way
         ' they end up holding exactly Steps entries.
         If _ramp Is Nothing OrElse Not _ramp.Count = _steps Then

@@ -298,6 +298,8 @@ Public Class MetroCheckBox
         ColorRamp.StartColor = BackColor
         ColorRamp.EndColor = ActiveTheme.Colors.AccentLightLight
         ColorRamp.CreateRamp()
+        ' The rebuilt ramp has disposed its old brushes, so a hover brush taken from it is dropped.
+        If hoverBrush IsNot uncheckBrush Then hoverBrush = Nothing
 
         If Enabled Then
             activeTextBrush = ActiveTheme.Brushes.ControlText
