@@ -22,18 +22,21 @@ Public Class Image
         Dim thGraphics As Graphics = Graphics.FromImage(thImage)
         imgAttribute.SetColorMatrix(imgColorMatrix)
         thGraphics.DrawImage(image, thImageRect, 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, imgAttribute)
+        thGraphics.Dispose()
+        imgAttribute.Dispose()
 
         Return thImage
     End Function
 
     ''' <summary>
-    ''' image must not be Nothing. alpha scales each pixel's opacity, so 0.5 halves it; the result
-    ''' is a new bitmap the caller owns.
+    ''' alpha scales each pixel's opacity, so 0.5 halves it. Returns a new bitmap the caller owns,
+    ''' or Nothing for Nothing.
     ''' </summary>
     Public Shared Function SetAlpha(ByVal image As System.Drawing.Image, ByVal alpha As Single) As System.Drawing.Image
+        If (image Is Nothing) Then Return Nothing
 
         Dim imgAttribute As New ImageAttributes()
-        Dim imgColorMatrix As New ColorMatrix(New Single()() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single() {0, 0, 0, alpha, 0}, New Single() {1, 1, 1, 0, 1}})
+        Dim imgColorMatrix As New ColorMatrix(New Single()() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single() {0, 0, 0, alpha, 0}, New Single() {0, 0, 0, 0, 1}})
 
         Dim thImageRect As Rectangle = Rectangle.Round(image.GetBounds(GraphicsUnit.Pixel))
         Dim thImage As New Bitmap(image.Width, image.Height)
