@@ -206,7 +206,7 @@ Public Class OperatingSystem
 
     Public Shared ReadOnly Property IsThemingEnabled As Boolean?
         Get
-            If Not _isWindowsVistaOrAbove Then Return New Boolean?(False)
+            If Not IsWindowsVistaOrAbove.Value Then Return New Boolean?(False)
             ' The first result is kept, so read this only after Application.EnableVisualStyles; an
             ' earlier read fixes whatever it returned then for the process.
             If Not _isThemingEnabled.HasValue Then _isThemingEnabled = Application.RenderWithVisualStyles
