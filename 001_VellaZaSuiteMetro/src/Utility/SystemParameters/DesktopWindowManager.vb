@@ -32,6 +32,7 @@ Public Class DesktopWindowManager
     ''' </summary>
     Public Shared Sub RefreshProperties()
 
+        registryReadFailed = False
         GetProperties()
 
     End Sub
@@ -40,8 +41,8 @@ Public Class DesktopWindowManager
     '''     Avoids code duplication.
     ''' </summary>
     Private Shared Sub GetProperties()
-        ' Once a read has failed this returns at once, so later calls, including
-        ' RefreshProperties, never try the registry again and never refresh the computed colour.
+        ' Once a read has failed this returns at once, so later property reads never try the
+        ' registry again until RefreshProperties clears the flag.
         If registryReadFailed Then Return
         Dim key As Microsoft.Win32.RegistryKey = Nothing
         Try
