@@ -58,10 +58,7 @@ Partial Public Class HTTP
             AddHandler info.DownloadPercentage, AddressOf Info_DownloadPercentage
             AddHandler info.DownloadFinishing, AddressOf Info_DownloadFinishing
 
-            Dim success As Boolean = DownloadFileWithProgress(New Uri(url), localFileName, info)
-            ' A failed read or write returns False without raising DownloadFinishing.
-            If Not success AndAlso _webException Is Nothing Then _webException = New WebException(info.LastError)
-            Return success
+            Return DownloadFileWithProgress(New Uri(url), localFileName, info)
         End Function
 
         Private Sub Info_DownloadStarting(ByRef downloadFileInfo As DownloadFileInfo, localFileName As String,

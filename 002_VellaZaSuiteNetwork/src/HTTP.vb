@@ -222,7 +222,7 @@ Partial Public Class HTTP
 
 
         'Validate that something was returned
-        If response.ContentLength > 0 Then
+        If response.ContentLength <> 0 Then
             If Not downloadFileInfoCallback Is Nothing Then
                 downloadFileInfoCallback.EventDownloadStarting(localFileName, response, downloadFileInfoCallback)
             End If
@@ -252,6 +252,8 @@ Partial Public Class HTTP
         Try
             outStream = IO.File.Create(localFileName)
         Catch ex As Exception
+            inStream.Close()
+            response.Close()
             If Not downloadFileInfoCallback Is Nothing Then
                 downloadFileInfoCallback.LastError =
                     "Cannot create LocalFilename as it is being used by another process."
@@ -291,8 +293,17 @@ Partial Public Class HTTP
             inStream.Close()
             outStream.Close()
 
-            ' Read or write failures return False without raising DownloadFinishing, LastError
-            ' keeps its earlier value, and the partly written file stays on disk.
+            ' Read or write failures remove the partly written file, record the error and
+            ' raise DownloadFinishing before returning False.
+            Try
+                IO.File.Delete(localFileName)
+            Catch deleteEx As Exception
+
+            End Try
+            If Not downloadFileInfoCallback Is Nothing Then
+                downloadFileInfoCallback.LastError = ex.Message
+                downloadFileInfoCallback.EventDownloadFinishing(localFileName, response, downloadFileInfoCallback)
+            End If
             Return False
         End Try
 
