@@ -30,10 +30,13 @@ Class Forms
 
     Friend Shared Sub ShowCategories(Optional preselectedCategory As Plugins.Category = Nothing)
         Categories = New TIC.Main.Forms.Categories(preselectedCategory)
-        ' Categories are saved only when the dialog returns OK.
-        If Categories.ShowDialog(Main) = System.Windows.Forms.DialogResult.OK Then
-            Core.Categories.Save()
-        End If
+        ' Categories are saved only when the dialog returns OK. Its FormClosing clears
+        ' Categories, so the dialog is disposed through Using.
+        Using Categories
+            If Categories.ShowDialog(Main) = System.Windows.Forms.DialogResult.OK Then
+                Core.Categories.Save()
+            End If
+        End Using
     End Sub
 
     Private Delegate Sub ShowViewerCB(ByVal item As TIC.Main.Plugins.Item)
@@ -53,8 +56,8 @@ Class Forms
             ' shown.
             If Main.Visible Then
                 ' The viewer is owned by the main form only when the setting asks for it and it
-                ' has no owner yet.
-                If Settings.Main.Gui.ShowViewerOnMainFocus AndAlso Viewer.Owner Is Nothing Then
+                ' has no owner yet and is not already shown.
+                If Settings.Main.Gui.ShowViewerOnMainFocus AndAlso Viewer.Owner Is Nothing AndAlso Not Viewer.Visible Then
                     Viewer.Show(Main)
                 Else
                     Viewer.Show()
