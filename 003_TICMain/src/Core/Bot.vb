@@ -188,6 +188,7 @@ Namespace Core
                 ' -123456 gives "123456-abc.jpg". Math.Abs throws for Integer.MinValue, and that
                 ' lands in the Catch below.
                 localFileName = Math.Abs(Item.FullUrl.GetHashCode()).ToString & "-" & Path.GetFileName(Item.FullUrl)
+                If localFileName.Contains("?") Then localFileName = localFileName.Substring(0, localFileName.IndexOf("?"c))
             Catch ex As Exception
                 Common.Gui.Status("Error downloading item.", Common.Gui.StatusType.Error)
                 Exit Sub
