@@ -45,12 +45,12 @@ Namespace Core
                     Return False
                 End If
 
-                ' An exception from the plugin leaves List as it was and falls through to the
+                ' An exception from the plugin leaves List empty and falls through to the
                 ' emptiness check.
                 List = Services.Active.GetItems()
 
             Catch ex As Exception
-
+                List = New List(Of Plugins.Item)
             End Try
 
             Common.Forms.Main.tbrService_Download.Enabled = True
@@ -252,7 +252,9 @@ Namespace Core
 
             gfx.Dispose()
 
+            Dim oldImage = item.ThumbnailImage
             item.ThumbnailImage = newImage
+            oldImage.Dispose()
         End Sub
     End Class
 
