@@ -5,10 +5,24 @@ Imports VellaZa.Suite.FileSystem.IO
 Namespace Common
 ''' <summary>
 ''' Shared window helpers for the main form: status-bar text and icons, progress, the empty-list
-''' placeholders and boss mode. Every member reaches into Forms.Main, so it must already be
-''' assigned.
+''' placeholders, boss mode and window icons. Every member but IconFromBitmap reaches into
+''' Forms.Main, so it must already be assigned.
 ''' </summary>
 Public Class Gui
+
+    Private Declare Auto Function DestroyIcon Lib "user32.dll" (hIcon As IntPtr) As Boolean
+
+    ''' <summary>
+    ''' An icon of its own made from the bitmap. The handle that GetHicon makes is destroyed on
+    ''' Windows; Mono has no user32.
+    ''' </summary>
+    Friend Shared Function IconFromBitmap(bitmap As Bitmap) As Icon
+        Dim hIcon As IntPtr = bitmap.GetHicon
+        Using handleIcon As Icon = Icon.FromHandle(hIcon)
+            IconFromBitmap = CType(handleIcon.Clone(), Icon)
+        End Using
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+    End Function
 #Region " Properties "
 
     ''' <summary>

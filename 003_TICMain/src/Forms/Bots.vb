@@ -9,7 +9,7 @@ Friend Class Bots
     End Property
 
     Private Sub Bots_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Icon = Icon.FromHandle(My.Resources.robot.GetHicon)
+        Icon = Common.Gui.IconFromBitmap(My.Resources.robot)
 
         Common.Settings.Main.Metrics.Bots.Apply(Me)
         Common.Settings.Main.Metrics.BotsOpen = True
