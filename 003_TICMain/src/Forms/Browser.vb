@@ -39,7 +39,7 @@ Class Browser
 
 #Region "Form load/close"
     Private Sub Browser_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.Browser32.GetHicon)
+        Me.Icon = Common.Gui.IconFromBitmap(My.Resources.Browser32)
         Common.Settings.Main.Metrics.Browser.Apply(Me)
         ' Mono lays the hosted address box out one pixel wide until its width is set once the form exists.
         tbrMain_Address.Width = 500
