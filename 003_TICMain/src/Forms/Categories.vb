@@ -203,13 +203,14 @@ Friend Class Categories
     End Sub
 
     Private Sub tbrCategories_CreateFolder_Click(sender As Object, e As EventArgs) Handles tbrCategories_CreateFolder.Click
-        ' Checks run in order: empty, already exists, then create. The path is used as typed,
-        ' without expanding %TICDRIVE%.
+        ' Checks run in order: empty, already exists, then create. %TICDRIVE% is expanded to
+        ' the real drive before the path is checked or created.
+        Dim folder As String = txtFolder.Text.Replace("%TICDRIVE%", Common.Locations.TicDrive)
         If txtFolder.Text.IsEmpty Then
             MessageBox.Show("Enter a folder path before attempting to create it.", "Create Folder for Category", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        ElseIf txtFolder.Text.DirectoryExistsOnDisk Then
+        ElseIf folder.DirectoryExistsOnDisk Then
             MessageBox.Show("The folder for the current category already exists.", "Create Folder for Category", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        ElseIf txtFolder.Text.CreateDirectory() Then
+        ElseIf folder.CreateDirectory() Then
             MessageBox.Show("The folder for the selected category has been created.", "Folder Created", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             MessageBox.Show("There was an error creating the folder for the selected category.", "Create Folder Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -274,6 +275,8 @@ Friend Class Categories
         For Each lvi As ListViewItem In lvwCategories.Items
             If Not DirectCast(lvi.Tag, Category).DirectoryExists Then
                 lvi.StateImageIndex = 2
+            ElseIf lvi.StateImageIndex = 2 Then
+                lvi.StateImageIndex = If(lvi.Selected, 1, -1)
             End If
         Next
         lvwCategories.EndUpdate()
