@@ -140,9 +140,9 @@ Partial Friend Class Main
 			Common.Settings.Save()
 			' Save Plug-in Handler Options
 			Plugins.Handler.SaveMetadata()
-			Plugins.Handler.Dispose()
-			Core.PluginSystem.Dispose()
 		End If
+		Plugins.Handler.Dispose()
+		Core.PluginSystem.Dispose()
 		Core.Executive.Dispose()
 		Common.Locations.Cleanup()
 		' Failures are ignored here, as they are in ShellPack.Initialize during load.
