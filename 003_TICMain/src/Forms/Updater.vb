@@ -100,14 +100,12 @@ Class Updater
         Me.lvwUpdates.Items.Clear()
         Me.imlUpdates.Images.Clear()
 
+        Me.AppUpdateAvailable = Me.UpdateItemList.Exists(Function(u) u.IsApplicationUpdate)
+
         For Each updateItem In Me.UpdateItemList
             Dim item As New ListViewItem(updateItem.Name) With { _
                                                                 .Checked = True, _
                                                                 .Tag = updateItem}
-
-            If updateItem.IsApplicationUpdate Then
-                Me.AppUpdateAvailable = True
-            End If
 
             If updateItem.IsApplicationUpdate = False AndAlso Me.AppUpdateAvailable Then
                 item.Checked = False
