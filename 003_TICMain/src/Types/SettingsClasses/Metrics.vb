@@ -132,6 +132,7 @@ Public Class Metrics
 				Me.Categories = Nothing
 				Me.Browser = Nothing
 				Me.Bots = Nothing
+				Me.Log = Nothing
 			End If
 		End If
 		Me.disposedValue = True
