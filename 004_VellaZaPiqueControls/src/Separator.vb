@@ -89,12 +89,16 @@ Friend Class Separator
                 Case StyleFlag.Standard
                     ' Runs one pixel past both edges so the line spans the full width; the extra
                     ' pixels are clipped.
-                    e.Graphics.DrawLine(New Pen(_darkColor), -1, 0, Me.Width + 1, 0)
+                    Using darkPen As New Pen(_darkColor)
+                        e.Graphics.DrawLine(darkPen, -1, 0, Me.Width + 1, 0)
+                    End Using
                     ' The light row sits directly under the dark one, so both show only when
                     ' Height is at least two.
-                    e.Graphics.DrawLine(New Pen(_lightColor), -1, 1, Me.Width + 1, 1)
+                    Using lightPen As New Pen(_lightColor)
+                        e.Graphics.DrawLine(lightPen, -1, 1, Me.Width + 1, 1)
+                    End Using
                 Case StyleFlag.WindowsXP
-                    e.Graphics.DrawLine(New Pen(System.Drawing.SystemColors.ActiveBorder), -1, 0, Me.Width + 1, 0)
+                    e.Graphics.DrawLine(System.Drawing.SystemPens.ActiveBorder, -1, 0, Me.Width + 1, 0)
                 ' Automatic draws no line at all.
                 Case StyleFlag.Automatic
             End Select
@@ -102,10 +106,14 @@ Friend Class Separator
         Else
             Select Case _seperatorStyle
                 Case StyleFlag.Standard
-                    e.Graphics.DrawLine(New Pen(_darkColor), 0, 0, 0, Me.Height)
-                    e.Graphics.DrawLine(New Pen(_lightColor), 1, 0, 1, Me.Height)
+                    Using darkPen As New Pen(_darkColor)
+                        e.Graphics.DrawLine(darkPen, 0, 0, 0, Me.Height)
+                    End Using
+                    Using lightPen As New Pen(_lightColor)
+                        e.Graphics.DrawLine(lightPen, 1, 0, 1, Me.Height)
+                    End Using
                 Case StyleFlag.WindowsXP
-                    e.Graphics.DrawLine(New Pen(System.Drawing.SystemColors.ActiveBorder), 0, 0, 0, Me.Height)
+                    e.Graphics.DrawLine(System.Drawing.SystemPens.ActiveBorder, 0, 0, 0, Me.Height)
                 Case StyleFlag.Automatic
             End Select
         End If
@@ -113,7 +121,9 @@ Friend Class Separator
         If (Me.BorderStyle = BorderStyle.FixedSingle) Then
             ' Width - 1 and Height - 1 because a one-pixel outline covers one extra pixel; at 149
             ' x 5 it spans 0..148 and 0..4. Drawn last, so it lies over the line.
-            e.Graphics.DrawRectangle(New Pen(_borderColor), 0, 0, Me.Width - 1, Me.Height - 1)
+            Using borderPen As New Pen(_borderColor)
+                e.Graphics.DrawRectangle(borderPen, 0, 0, Me.Width - 1, Me.Height - 1)
+            End Using
         End If
 
     End Sub
