@@ -27,7 +27,9 @@ Friend Class Core
         Dim Items As List(Of Item) = New List(Of Item)
         ' The XPath only selects img elements that carry a src attribute, so Attributes("src")
         ' below always finds one.
-        For Each Node As HtmlNode In doc.DocumentNode.SelectNodes("//img[@src]")
+        Dim nodes As HtmlNodeCollection = doc.DocumentNode.SelectNodes("//img[@src]")
+        If nodes Is Nothing Then Return Items
+        For Each Node As HtmlNode In nodes
             Dim itemSrc As HtmlAttribute = Node.Attributes("src")
 
             ' If itemSrc is null then continue to the next item.
