@@ -46,18 +46,22 @@ Class Core
 
         Dim lstItems As New List(Of Item)
 
-        For Each nodeImage As HtmlNode In doc.DocumentNode.SelectNodes("//img")
+        Dim nodes As HtmlNodeCollection = doc.DocumentNode.SelectNodes("//img")
+        If nodes Is Nothing Then Return lstItems
+        For Each nodeImage As HtmlNode In nodes
             Dim attSRC As HtmlAttribute = nodeImage.Attributes("src")
 
             ' Only images whose src contains "thumb/" become items. Other images on the page are
             ' passed over.
-            If (Not attSRC.Value Is Nothing) AndAlso attSRC.Value.Length > 0 AndAlso attSRC.Value.Contains("thumb/") AndAlso (Not IgnoreItem(attSRC.Value)) Then
+            If attSRC IsNot Nothing AndAlso (Not attSRC.Value Is Nothing) AndAlso attSRC.Value.Length > 0 AndAlso attSRC.Value.Contains("thumb/") AndAlso (Not IgnoreItem(attSRC.Value)) Then
                 Dim tmpItem As New Item
                 Dim fullURL As String
 
                 ' The full-size link is the href of the element that directly wraps the thumbnail
                 ' image.
-                fullURL = attSRC.OwnerNode.ParentNode.Attributes("href").Value
+                Dim attHREF As HtmlAttribute = attSRC.OwnerNode.ParentNode.Attributes("href")
+                If attHREF Is Nothing Then Continue For
+                fullURL = attHREF.Value
 
                 tmpItem.ThumbUrl = If(attSRC.Value.StartsWith("//"), "http:" & attSRC.Value, attSRC.Value)
                 tmpItem.FullUrl = If(fullURL.StartsWith("//"), "http:" & fullURL, fullURL)
