@@ -149,12 +149,13 @@ Namespace AppFramework
         ''' </summary>
         Public Overloads Sub InitializeByGuid(ParamArray guids() As String)
             For Each item As Plugin In _list
+                Dim found As Boolean = False
                 For Each guidValue As String In guids
                     If guidValue = item.Guid Then
-                        Exit For
+                        found = True : Exit For
                     End If
                 Next
-                If item.InitializationResult <> PluginInitializationResults.OK Then
+                If found AndAlso item.InitializationResult <> PluginInitializationResults.OK Then
                     item._initializationResult = Initialize(item)
                     _parent.Logging.Add(item.Name & " initialised " & item._initializationResult.ToString & ".", Logging.Levels.Verbose, "Plugins")
                 End If
@@ -253,7 +254,8 @@ Namespace AppFramework
                             Catch ex As IO.FileNotFoundException
                                 _parent.Logging._hasStartupErrors = True
                             Catch ex As Exception
-
+                                _parent.Logging.Add("Error loading settings for plugin " & newPlugin.Name & ": " & ex.Message, Logging.Levels.Warning, "Plugins") : _parent.Logging._hasStartupErrors = True
+                                newPlugin._settingsFilename = ""
                             End Try
                         End If
 
@@ -268,7 +270,7 @@ Namespace AppFramework
                 _list.Add(newPlugin)
             Next
             If countAvailable = 0 Then logStr += "-none-"
-            _parent.AddLogEntryIfEnabled(logStr.TrimEnd(", "), Logging.Levels.Debug, "Plugins")
+            _parent.AddLogEntryIfEnabled(logStr.TrimEnd(","c, " "c), Logging.Levels.Debug, "Plugins")
         End Sub
 
         Friend Function GetPluginByGuid(pluginGuid As String) As Plugin
@@ -404,6 +406,7 @@ Namespace AppFramework
             If _parent.NeverSaveAnything Then Return False
             Dim directoryPath As String
             For Each updateFile In db.Files
+                If Not updateFile.Enabled OrElse updateFile.Destination.IsEmpty Then Continue For
                 For Each dest In updateFile.Destination.Split("|")
                     directoryPath = IO.Path.GetDirectoryName(InjectDestCodes(dest))
                     Directory.Create(directoryPath)
