@@ -3,6 +3,7 @@ Imports VellaZa.Suite.Controls
 Imports VellaZa.Suite.Controls.ExtensionMethods
 Imports VellaZa.Suite.Controls.ExtensionMethodsStringEmpty
 Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
 
 Namespace AppFramework.Settings
     Public Class PropertyCollection
@@ -90,7 +91,9 @@ Namespace AppFramework.Settings
         ''' </summary>
         Public Function Item(Of T)(key As String) As T
             If _list.ContainsKey(key) Then
-                Return CType(_list.Item(key), T)
+                Dim value As Object = _list.Item(key)
+                If TypeOf value Is JToken Then Return DirectCast(value, JToken).ToObject(Of T)()
+                Return CType(value, T)
             Else
                 Return Nothing
             End If
