@@ -59,7 +59,7 @@ Namespace AppFramework.Theming.BaseControls
         <DefaultValue(GetType(Image), Nothing)>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property Image() As Image
             Get
                 Return _image
@@ -103,7 +103,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("FlatStyle, Border Color")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property FlatAppearanceBorderColor() As Color
             Get
                 Return _flatAppearanceBorderColor
@@ -140,7 +140,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("FlatStyle, Checked Back Color")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property FlatAppearanceCheckedBackColor() As Color
             Get
                 Return _flatAppearanceCheckedBackColor
@@ -155,7 +155,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("FlatStyle, Mouse Down Back Color")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property FlatAppearanceMouseDownBackColor() As Color
             Get
                 Return _FlatAppearanceMouseDownBackColor
@@ -170,7 +170,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("FlatStyle, Mouse Over Back Color")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property FlatAppearanceMouseOverBackColor() As Color
             Get
                 Return _flatAppearanceMouseOverBackColor
