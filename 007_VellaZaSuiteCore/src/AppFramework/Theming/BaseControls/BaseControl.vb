@@ -194,7 +194,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("Color, Background")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property BackColor() As Color
             Get
                 Return _BackColor
@@ -209,7 +209,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("Color, Foreground")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property ForeColor() As Color
             Get
                 Return _foreColor
@@ -224,7 +224,7 @@ Namespace AppFramework.Theming.BaseControls
         <DisplayName("Background Image")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property BackgroundImage() As Image
             Get
                 Return _backgroundImage
@@ -235,8 +235,7 @@ Namespace AppFramework.Theming.BaseControls
         End Property
 
         ''' <summary>
-        ''' This is the only appearance property without XmlAttribute, so it is written as a child
-        ''' element.
+        ''' This is the only appearance property written as a child element.
         ''' </summary>
         <Category("Appearance (Base)")>
         <DefaultValue(GetType(ImageLayout), "None")>
