@@ -102,13 +102,13 @@ Public Class BaselineServicesTests
     End Sub
 
     <Fact>
-    Public Sub FourChanReadsTheBoardRootAndPageThree()
+    Public Sub FourChanReadsTheBoardRootAndPageTwo()
         Dim service = _f.Service(Of FourChan)
         Dim result = Items(service)
-        ' TotalPages 2: the root and page "3" (page 2 is skipped), 8 posts each; sticky and
-        ' deleted-file icons are ignored.
+        ' TotalPages 2: the root and page "2", 8 posts each; sticky and deleted-file icons are
+        ' ignored.
         Assert.Equal(16, result.Count)
-        Assert.All(result, Sub(i) Assert.Matches("^http://0\.thumbs\.4chan\.org/a/thumb/140000000[03]\d{3}s\.jpg$", i.ThumbUrl))
+        Assert.All(result, Sub(i) Assert.Matches("^http://0\.thumbs\.4chan\.org/a/thumb/140000000[02]\d{3}s\.jpg$", i.ThumbUrl))
         Assert.All(result, Sub(i) Assert.StartsWith("http://images.4chan.org/a/src/", i.FullUrl))
         Assert.Contains(result, Function(i) i.FullUrl.EndsWith(".webm"))
     End Sub
@@ -187,8 +187,8 @@ Public Class BaselineServicesTests
         Dim settings = CType(service.Settings, FunnyJunk.ServiceSettings)
         Try
             settings.TotalItems = 3
-            ' The transparent pixel comes first and is ignored, but counted.
-            Assert.Equal(2, Items(service).Count)
+            ' The transparent pixel comes first and is ignored, and not counted.
+            Assert.Equal(3, Items(service).Count)
         Finally
             settings.TotalItems = 100
         End Try

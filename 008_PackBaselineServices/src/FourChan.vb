@@ -118,12 +118,12 @@ Public Class FourChan : Implements IService
 
         Dim itemBag As New List(Of Item)
         parallelResultStream = New ConcurrentBag(Of Item)()
-        ' The upper bound is exclusive, so pageNumber runs from 2 to TotalPages + 1. The lowest
-        ' number stands for the board root, and the others are appended to it. With TotalPages = 3
-        ' the URLs are root, root & "3" and root & "4".
-        System.Threading.Tasks.Parallel.For(2, _serviceSettings.TotalPages + 2, Sub(pageNumber)
+        ' The upper bound is exclusive, so pageNumber runs from 1 to TotalPages. Page 1 is the
+        ' board root, and the others are appended to it. With TotalPages = 3 the URLs are root,
+        ' root & "2" and root & "3".
+        System.Threading.Tasks.Parallel.For(1, _serviceSettings.TotalPages + 1, Sub(pageNumber)
                                                                                     Dim pageUrl As String
-                                                                                    If pageNumber > 2 Then
+                                                                                    If pageNumber > 1 Then
                                                                                         pageUrl = CurrentLocationThumb & pageNumber.ToString
                                                                                     Else
                                                                                         pageUrl = CurrentLocationThumb
@@ -193,17 +193,19 @@ Public Class FourChan : Implements IService
         For Each linkNode As HtmlNode In linkNodes
             Dim ilink As HtmlAttribute = linkNode.Attributes("src")
 
-            Console.WriteLine(ilink.Value)
-            If ilink.Value Is Nothing OrElse ilink.Value.Length = 0 Then
+            If ilink Is Nothing OrElse ilink.Value Is Nothing OrElse ilink.Value.Length = 0 Then
                 Continue For
             End If
+            Console.WriteLine(ilink.Value)
 
             ' Only sources containing "s." that are not on the ignore list become items.
             If ilink.Value.Contains("s.") AndAlso Not IPack.TicSystem.Utility.IsIgnoredItem(ilink.Value, IgnoreList) Then
                 Dim _item As New Item
-                ' The full-size link is the href of the image's parent, so the image must sit
-                ' directly inside an element carrying href.
-                Dim itemLink As String = ilink.OwnerNode.ParentNode.Attributes("href").Value
+                ' The full-size link is the href of the image's parent, so an image that does not
+                ' sit directly inside an element carrying href is skipped.
+                Dim hrefAttribute As HtmlAttribute = ilink.OwnerNode.ParentNode.Attributes("href")
+                If hrefAttribute Is Nothing OrElse hrefAttribute.Value Is Nothing Then Continue For
+                Dim itemLink As String = hrefAttribute.Value
                 _item.ThumbUrl = If(ilink.Value.StartsWith("//"), "http:" & ilink.Value, ilink.Value)
                 _item.FullUrl = If(itemLink.StartsWith("//"), "http:" & itemLink, itemLink)
                 itemBag.Add(_item)

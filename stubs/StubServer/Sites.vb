@@ -147,7 +147,7 @@ Public Class Sites
     End Sub
 
     ' 4chan: //img whose src holds "s.", full picture in the parent's href; 17 boards, pages root and
-    ' 1..12 (the service asks for root & "3" up to root & "12").
+    ' 1..12 (the service asks for root & "2" up to root & "11").
     Private Sub BuildFourChan()
         Dim perPage As Integer = Math.Min(10, _all.Count)
         For b As Integer = 0 To Boards.Length - 1
