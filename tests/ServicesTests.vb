@@ -182,7 +182,7 @@ Public Class BaselineServicesTests
     End Sub
 
     <Fact>
-    Public Sub FunnyJunkCountsIgnoredPicturesTowardsTotalItems()
+    Public Sub FunnyJunkCountsOnlyListedPicturesTowardsTotalItems()
         Dim service = _f.Service(Of FunnyJunk)
         Dim settings = CType(service.Settings, FunnyJunk.ServiceSettings)
         Try

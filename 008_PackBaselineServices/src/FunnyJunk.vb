@@ -214,7 +214,7 @@ Public Class FunnyJunk
     ''' </summary>
     Public Function GetItems() As List(Of Item) Implements IService.GetItems
         ' Values below 1 are stored back as 1. For such values the loop in Backend_GetItems
-        ' would already stop after the first match, so this mainly keeps the saved setting
+        ' would already stop after the first item, so this mainly keeps the saved setting
         ' meaningful.
         If _serviceSettings.TotalItems < 1 Then
             _serviceSettings.TotalItems = 1
@@ -295,10 +295,6 @@ Public Class FunnyJunk
         ' Iterate though each image found.
         Dim counter As Integer
         For Each img As HtmlNode In nodeCol
-            ' counter rises before the ignore check, so ignored images still count toward
-            ' TotalItems. With TotalItems 10 and 2 ignored among the first 10 matches, only 8
-            ' items come back.
-            counter += 1
             ' Get the value of the 'original' attribute which contains the URL to the image
             Dim imgAtt As HtmlAttribute = img.Attributes("original")
             ' imgAtt cannot be Nothing here, because the XPath only selects images that have
@@ -310,15 +306,17 @@ Public Class FunnyJunk
             Try
                 ' The parent node must carry an href, or the lookup throws and is caught
                 ' below. The second argument is the page link that GetItem later resolves. Any
-                ' failure here drops every item gathered so far, since the whole call returns
-                ' Nothing.
+                ' failure here skips only this image.
                 i = New Item(imgAtt.Value, CurrentLocationThumb & img.ParentNode.Attributes("href").Value, _serviceInformation.Guid)
             Catch ex As Exception
                 ' File was already downloaded or Item is ignored through Banned File Protection, or another ignored reason.
-                Return Nothing
+                Continue For
             End Try
             ' Add the item to the list
             images.Add(i)
+            ' counter rises only for added items, so ignored or skipped images do not count
+            ' toward TotalItems.
+            counter += 1
             ' Stop if we have enough items
             If counter >= _serviceSettings.TotalItems Then
                 Exit For
