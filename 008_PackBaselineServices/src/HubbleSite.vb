@@ -186,7 +186,7 @@ Public Class HubbleSite
 
         ' Parse the DOM and find each image tag that holds a thumbnail
 
-        For Each img As HtmlNode In hDoc.DocumentNode.SelectNodes("//img")
+        For Each img As HtmlNode In If(hDoc.DocumentNode.SelectNodes("//img"), New HtmlNodeCollection(Nothing))
             ' Not every img tag has a src, so the attribute is checked for Nothing.
             Dim imgAtt As HtmlAttribute = img.Attributes("src")
             If imgAtt IsNot Nothing Then
