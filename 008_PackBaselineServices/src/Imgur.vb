@@ -166,7 +166,9 @@ Public Class Imgur
 
         ' The XPath keeps only images with a src, so the attribute lookup below always finds
         ' one.
-        For Each img As HtmlNode In hDoc.DocumentNode.SelectNodes("//img[@src]")
+        Dim imgNodes As HtmlNodeCollection = hDoc.DocumentNode.SelectNodes("//img[@src]")
+        If imgNodes Is Nothing Then Return images
+        For Each img As HtmlNode In imgNodes
             Dim imgAtt As HtmlAttribute = img.Attributes("src")
             ' Ignored sources are dropped before any URL is built from them.
             If imgAtt.Value Is Nothing OrElse IPack.TicSystem.Utility.IsIgnoredItem(imgAtt.Value, IgnoreList) Then Continue For
