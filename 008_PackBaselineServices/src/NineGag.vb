@@ -87,11 +87,14 @@ Public Class NineGag : Implements IService
 
         Dim itemBag As New List(Of Item)
 
-        For Each linkNode As HtmlNode In doc.DocumentNode.SelectNodes("//img")
+        Dim imgNodes As HtmlNodeCollection = doc.DocumentNode.SelectNodes("//img")
+        If imgNodes Is Nothing Then Return itemBag
+
+        For Each linkNode As HtmlNode In imgNodes
             Dim ilink As HtmlAttribute = linkNode.Attributes("src")
 
-            ' Empty and ignored sources are skipped.
-            If ilink.Value IsNot Nothing AndAlso ilink.Value.Length > 0 AndAlso Not IPack.TicSystem.Utility.IsIgnoredItem(ilink.Value, IgnoreList) Then
+            ' Missing, empty and ignored sources are skipped.
+            If ilink IsNot Nothing AndAlso ilink.Value IsNot Nothing AndAlso ilink.Value.Length > 0 AndAlso Not IPack.TicSystem.Utility.IsIgnoredItem(ilink.Value, IgnoreList) Then
                 Dim _item As New Item
                 _item.ThumbUrl = ilink.Value
                 ' For example, ".../abc_460s.jpg" becomes ".../abc_700b.jpg". A source without
