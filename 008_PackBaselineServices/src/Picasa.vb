@@ -174,8 +174,10 @@ Public Class Picasa
         ' Media RSS namespace. The thumbnail and content elements are looked up in it.
         Dim ns As XNamespace = "http://search.yahoo.com/mrss/"
         ' Errors while loading or parsing the feed are not caught here and reach the caller.
-        Dim reader As XmlReader = XmlReader.Create(_serviceInformation.ServiceUrl)
-        Dim feed As SyndicationFeed = SyndicationFeed.Load(reader)
+        Dim feed As SyndicationFeed
+        Using reader As XmlReader = XmlReader.Create(_serviceInformation.ServiceUrl)
+            feed = SyndicationFeed.Load(reader)
+        End Using
         Dim thumbnailUrl As String = Nothing
         Dim itemUrl As String = Nothing
 
@@ -185,6 +187,8 @@ Public Class Picasa
             ' Checked before each entry, so at most MaximumImages items are returned. counter
             ' rises only when an item is actually added.
             If counter >= _serviceSettings.MaximumImages Then Exit For
+            thumbnailUrl = Nothing
+            itemUrl = Nothing
             ' The entry's first link is a fallback full-size link. It is overwritten by the
             ' content url when a thumbnail is found.
             If syItem.Links.Count > 0 Then itemUrl = syItem.Links(0).Uri.ToString
@@ -201,8 +205,8 @@ Public Class Picasa
                     itemUrl = CStr(element.Element(ns + "content").Attribute("url"))
                 End If
             Next
-            ' Both values are cleared only after an item is added. A value from an entry that
-            ' lacked its partner can therefore carry into the next entry.
+            ' Both values are cleared at the start of each entry, so a value from an entry that
+            ' lacked its partner does not carry into the next entry.
             If thumbnailUrl IsNot Nothing AndAlso itemUrl IsNot Nothing Then
                 ReturnList.Add(New Item(thumbnailUrl, itemUrl, _serviceInformation.Guid))
                 counter += 1
