@@ -40,7 +40,7 @@ Namespace AppFramework.Theming.BaseControls.Custom
         <DefaultValue(GetType(Color), "ActiveCaption")>
         <Description("")>
         <Browsable(True)>
-        <XmlAttribute>
+        <XmlIgnore>
         Public Property CustomColor() As Color
             Get
                 Return _customColor
