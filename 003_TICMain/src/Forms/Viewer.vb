@@ -59,7 +59,7 @@ Public Class Viewer
     End Sub
 
     Private Sub Viewer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Icon = Icon.FromHandle(My.Resources.Logo16.GetHicon)
+        Icon = Common.Gui.IconFromBitmap(My.Resources.Logo16)
         Common.Settings.Main.Metrics.Viewer.Apply(Me)
         picViewer.ImagePosition = Common.Settings.Main.Viewer.Mode
         ShowAnimationControls = Common.Settings.Main.Viewer.ShowAnimationControls
