@@ -108,6 +108,7 @@ Namespace Forms.Controls
 
                 End Select
 
+                If _themeForeColorBrush IsNot Nothing Then _themeForeColorBrush.Dispose()
                 _themeForeColorBrush = New SolidBrush(_themeForeColor)
                 Invalidate()
             End Set
@@ -154,6 +155,8 @@ Namespace Forms.Controls
                 RemoveHandler _metroForm.WindowActivityChanged, AddressOf MetroBaseLabelControl_WindowActivityChanged
                 If _addedAsFormDragger Then _metroForm.RemoveFormDragger(Me)
             End If
+            _addedAsFormDragger = False
+            _metroForm = Nothing
         End Sub
 
         Private Sub MetroBaseLabelControl_WindowActivityChanged(sender As System.Object, e As MetroForm.WindowActivityChangedEventArgs)
