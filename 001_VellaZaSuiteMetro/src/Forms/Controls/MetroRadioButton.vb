@@ -110,6 +110,7 @@ Namespace Forms.Controls
                 RemoveHandler _metroForm.WindowActivityChanged, AddressOf Me.MetroRadioButton_WindowActivityChanged
                 _metroForm.RemoveFormDragger(Me)
             End If
+            _metroForm = Nothing
         End Sub
 
         ''' <summary>
