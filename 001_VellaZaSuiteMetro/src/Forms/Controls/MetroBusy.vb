@@ -86,6 +86,7 @@ Namespace Forms.Controls
                     e.Graphics.FillRectangle(If(isLit, lit, unlit), i * (Height + SEGMENT_GAP), 0, Height, Height)
                 Next
             End Using
+            MyBase.OnPaint(e)
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
