@@ -176,6 +176,7 @@ Namespace Forms
         End Property
 
         Private Sub ProcessWatermark()
+            If _watermarkImageProcessed IsNot Nothing Then _watermarkImageProcessed.Dispose()
             _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImage, _watermarkImageContrast, 0)
             Invalidate()
         End Sub
