@@ -152,6 +152,26 @@ Public Class AppJobsTests
         End Using
     End Sub
 
+    ' The Categories dialog creates a folder given with %TICDRIVE% on the real drive.
+    <Fact>
+    Public Sub Categories_CreateFolderExpandsTicDrive()
+        Dim categories = Core.Categories.List
+        Common.Locations.TicDrive = Path.GetPathRoot(_program)
+        Dim folder = Path.Combine(_program, "Wallpapers")
+        Dim category As New Plugins.Category("Wallpapers") With {.Group = "Pictures", .Directory = "%TICDRIVE%" & folder.Substring(Common.Locations.TicDrive.Length)}
+        Core.Categories.List = New List(Of Plugins.Category) From {category}
+        Try
+            Using main As New Forms.Main, form As New Forms.Categories(category) With {.ShowInTaskbar = False}
+                Common.Forms.Main = main
+                form.Show()
+                Assert.Equal({"Folder Created"}, Answering("OK", Sub() form.tbrCategories_CreateFolder.PerformClick()))
+            End Using
+            Assert.True(Directory.Exists(folder))
+        Finally
+            Core.Categories.List = categories
+        End Try
+    End Sub
+
     ' T19: About shows the version (major.minor), each installed premium pack once, and opens its
     ' links.
     <Fact>

@@ -108,6 +108,20 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub PropertyListIsReadBackAfterSavingAsJson()
+        Dim file = Path.GetTempFileName()
+        Try
+            Dim properties As New PropertyCollection
+            properties.Add("recent", New List(Of String) From {"a", "b"})
+            VellaZa.Suite.FileSystem.IO.File.Serializer.SaveJson(properties, file)
+            Dim loaded = VellaZa.Suite.FileSystem.IO.File.Serializer.LoadJson(Of PropertyCollection)(file)
+            Assert.Equal({"a", "b"}, loaded.Item(Of List(Of String))("recent"))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExpiryCheckRefusesAPastDate()
         WithApp(Sub(app) Assert.Equal(App.States.Expired, app.State), expiry:=New Date(2020, 1, 1))
         WithApp(Sub(app) Assert.Equal(App.States.Uninitialised, app.State), expiry:=Date.Now.AddYears(1))

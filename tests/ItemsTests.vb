@@ -149,6 +149,11 @@ Public Class ItemsTests
         Assert.Equal({"Still Images", "Animated Images"}, rows.Select(Function(r) r.Group.Header).ToArray)
         Assert.Equal(New Size(100, 100), Core.Items.ThumbnailsImageList.Images(rows(0).ImageKey).Size)
         Assert.True(File.Exists(Path.Combine(Common.Locations.Path.TemporaryDownloads, "d_th.png")))
+
+        ' A service that throws lists nothing, not its previous items again.
+        _service.Result = Nothing
+        Assert.False(Core.Items.GetItemsForActiveService())
+        Assert.Empty(Core.Items.List)
     End Sub
 
     ' T4: Preview Selected downloads the full picture into the cache and shows it in the Viewer,

@@ -21,6 +21,13 @@ Public Class MetroTests
         End Sub
     End Class
 
+    Private Class HoverCheckBox
+        Inherits MetroControls.MetroCheckBox
+        Public Sub Hover(inside As Boolean)
+            If inside Then OnMouseEnter(EventArgs.Empty) Else OnMouseLeave(EventArgs.Empty)
+        End Sub
+    End Class
+
     Private Class CountingSubscriber
         Public WithEvents Subscription As New MetroBackend.Subscription(Me)
         Public Count As Integer
@@ -124,6 +131,58 @@ Public Class MetroTests
             Assert.True(second.Visible)
             form.ActivateControlByName("panMissing")
             Assert.True(second.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TabberSkipsUnavailableTabsAndCanBeCleared()
+        Using form As New ProbeForm() With {.ShowInTaskbar = False}
+            Dim tabber As New MetroControls.Tabber()
+            For Each name In {"a", "b", "c", "d"}
+                tabber.Tabs.Add(New MetroControls.Tabber.Tab() With {.Text = name})
+            Next
+            form.Controls.Add(tabber)
+            form.Show()
+            tabber.Tabs(1).IsEnabled = False
+            tabber.Tabs(2).IsVisible = False
+            tabber.SelectedTab = tabber.Tabs(3)
+            tabber.SelectPreviousTab()
+            Assert.Same(tabber.Tabs(0), tabber.SelectedTab)
+            tabber.SelectedTab = Nothing
+            Assert.Null(tabber.SelectedTab)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckBoxPaintsAfterAHoverAndAnAccentChange()
+        Dim before As Color = MetroBackend.ActiveTheme.Colors.Accent
+        Using form As New ProbeForm() With {.ShowInTaskbar = False}, box As New HoverCheckBox() With {.Text = "x"}, picture As New Bitmap(100, 30)
+            form.Controls.Add(box)
+            form.Show()
+            box.Hover(True)
+            WaitFor(Function() False, 1)
+            box.Hover(False)
+            WaitFor(Function() False, 1)
+            Try
+                MetroBackend.ActiveTheme.Colors.Accent = Color.Crimson
+                box.DrawToBitmap(picture, New Rectangle(0, 0, 100, 30))
+            Finally
+                MetroBackend.ActiveTheme.Colors.Accent = before
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ToolStripRendererLeavesDropDownAndLabelBackgroundsAlone()
+        Using strip As New ToolStrip() With {.Renderer = New Themes.Renderers.MetroToolStripRender()}, picture As New Bitmap(40, 20)
+            Dim button As New ToolStripDropDownButton("x"), label As New ToolStripLabel("x")
+            strip.Items.AddRange({button, label})
+            Using g = Graphics.FromImage(picture)
+                g.Clear(Color.White)
+                strip.Renderer.DrawDropDownButtonBackground(New ToolStripItemRenderEventArgs(g, button))
+                strip.Renderer.DrawLabelBackground(New ToolStripItemRenderEventArgs(g, label))
+            End Using
+            Assert.Equal(Color.White.ToArgb, picture.GetPixel(5, 5).ToArgb)
         End Using
     End Sub
 

@@ -41,6 +41,15 @@ Public Class NetworkTests
         Assert.Equal(CLng(data.Length), lastRead)
         Assert.Equal(100.0F, info.Progress)
         Assert.Null(finishedError)
+
+        ' An answer of unknown length (chunked) is downloaded too.
+        Using server As New LocalServer(Sub(c)
+                                            c.Response.SendChunked = True
+                                            c.Response.OutputStream.Write(data, 0, data.Length)
+                                        End Sub)
+            Assert.True(HTTP.DownloadFileWithProgress(New Uri(server.Url & "file.bin"), target, info))
+        End Using
+        Assert.Equal(data, File.ReadAllBytes(target))
         File.Delete(target)
     End Sub
 
