@@ -27,14 +27,14 @@ Public Class Startup
         End If
 
         ' Run one instance only
-        Dim createdNew_ As Boolean
-        ' The named mutex is owned at creation. createdNew_ is False when another copy already
+        Dim createdNew As Boolean
+        ' The named mutex is owned at creation. createdNew is False when another copy already
         ' holds it.
-        Dim appMutex As New Threading.Mutex(True, "BQS_THEIMAGECOLLECTOR", createdNew:=createdNew_)
+        Dim appMutex As New Threading.Mutex(True, "BQS_THEIMAGECOLLECTOR", createdNew:=createdNew)
         ' Mono does not share named mutexes between processes, so elsewhere a locked file decides.
-        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then createdNew_ = TakeInstanceLock()
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then createdNew = TakeInstanceLock()
         ' "nomutex" allows a second copy. The mutex object is still kept and disposed on exit.
-        If Parameters.DoesNotContain("nomutex") AndAlso Not createdNew_ Then
+        If Parameters.DoesNotContain("nomutex") AndAlso Not createdNew Then
             appMutex.Dispose()
             Return
         End If
@@ -94,29 +94,29 @@ Public Class Startup
 
         ' Core library names are never resolved here.
         If args.Name Is Nothing OrElse args.Name.Contains("mscor") Then Return Nothing
-        Dim an_ As String = Nothing
-        Dim o_ As Integer = args.Name.IndexOf(","c)
-        If o_ > 0 Then
+        Dim assemblyFile As String = Nothing
+        Dim commaIndex As Integer = args.Name.IndexOf(","c)
+        If commaIndex > 0 Then
             Try
-                an_ = args.Name.Substring(0, o_)
+                assemblyFile = args.Name.Substring(0, commaIndex)
             Catch ex As Exception
                 Return Nothing
             End Try
-            If an_ Is Nothing OrElse an_.Length = 0 Then
+            If assemblyFile Is Nothing OrElse assemblyFile.Length = 0 Then
                 Return Nothing
             End If
-            an_ &= ".dll"
+            assemblyFile &= ".dll"
             ' Only "pack." must be a prefix. The other markers match anywhere in the name.
-            If an_.ToLower.StartsWith("pack.") OrElse an_.ToLower.Contains("service.") OrElse an_.ToLower.Contains("system.") OrElse an_.ToLower.Contains("plugin.") Then
-                an_ = IO.Path.Combine(IO.Path.Combine(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TheImageCollector"), "Plugins"), an_)
+            If assemblyFile.ToLower.StartsWith("pack.") OrElse assemblyFile.ToLower.Contains("service.") OrElse assemblyFile.ToLower.Contains("system.") OrElse assemblyFile.ToLower.Contains("plugin.") Then
+                assemblyFile = IO.Path.Combine(IO.Path.Combine(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TheImageCollector"), "Plugins"), assemblyFile)
             Else
-                an_ = IO.Path.Combine(Application.StartupPath, an_)
+                assemblyFile = IO.Path.Combine(Application.StartupPath, assemblyFile)
             End If
             Try
-                If Not IO.File.Exists(an_) Then
+                If Not IO.File.Exists(assemblyFile) Then
                     Return Nothing
                 End If
-                Return Reflection.Assembly.LoadFrom(an_)
+                Return Reflection.Assembly.LoadFrom(assemblyFile)
             Catch ex As Exception
                 Return Nothing
             End Try

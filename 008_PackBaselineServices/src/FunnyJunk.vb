@@ -168,13 +168,13 @@ Public Class FunnyJunk
 
         ' Here FullUrl still holds the page link built in Backend_GetItems, not an image. The
         ' page is loaded to find the real image.
-        Dim tmpImageUrl As String = item.FullUrl
+        Dim pageUrl As String = item.FullUrl
 
         Dim client As New HtmlWeb
         client.UseCookies = True
         Dim hDoc As HtmlDocument
         Try
-            hDoc = client.Load(tmpImageUrl)
+            hDoc = client.Load(pageUrl)
         Catch ex As Exception
             ' A failed load returns Nothing, not the unchanged item.
             Return Nothing

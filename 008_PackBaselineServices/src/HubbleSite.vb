@@ -180,7 +180,7 @@ Public Class HubbleSite
         End Try
         ' Picks the suffix swapped in for "-thumb". Example: with Large, "m1-thumb.jpg"
         ' becomes "m1-large_web.jpg"; with Full, it becomes "m1-full_jpg.jpg".
-        Dim tmpImageUrl As String = If(_serviceSettings.Quality = ServiceSettings.Qualities.Full, "-full_jpg", "-large_web")
+        Dim qualitySuffix As String = If(_serviceSettings.Quality = ServiceSettings.Qualities.Full, "-full_jpg", "-large_web")
         ' Create our list to store the images
         Dim images As New List(Of Item)
 
@@ -193,7 +193,7 @@ Public Class HubbleSite
                 ' Only sources containing "-thumb" are taken as thumbnails.
                 If imgAtt.Value.Contains("-thumb") AndAlso Not IPack.TicSystem.Utility.IsIgnoredItem(imgAtt.Value, IgnoreList) Then
                     ' Replace swaps every "-thumb" in the source, not only the last one.
-                    images.Add(New Item(imgAtt.Value, imgAtt.Value.Replace("-thumb", tmpImageUrl), _serviceInformation.Guid))
+                    images.Add(New Item(imgAtt.Value, imgAtt.Value.Replace("-thumb", qualitySuffix), _serviceInformation.Guid))
                 End If
             End If
         Next

@@ -173,7 +173,7 @@ Partial Friend Class Main
         Keyboard.HandleInput(e)
     End Sub
 
-    Private Sub SplitContainer2_KeyUp(sender As Object, e As KeyEventArgs) Handles splitMenus.KeyUp
+    Private Sub splitMenus_KeyUp(sender As Object, e As KeyEventArgs) Handles splitMenus.KeyUp
         Keyboard.HandleInput(e)
     End Sub
 #End Region

@@ -47,7 +47,7 @@ Friend Class PluginDetails
 
 
     Private Sub ShowPluginDetails()
-        Dim f As String = ""
+        Dim editableSuffix As String = ""
 
         If Core.Services.Active IsNot Nothing Then
             Me.graHeader.Image = Core.Services.Active.Information.Logo16
@@ -58,7 +58,7 @@ Friend Class PluginDetails
         With Core.Services.Active
 
             If .SupportedFeatures.SupportsEditableSettings Then
-                f = ", Editable"
+                editableSuffix = ", Editable"
             End If
 
             Me.graHeader.Title = .Information.Name
@@ -67,7 +67,7 @@ Friend Class PluginDetails
             Me.labType.Text = .Information.Type.ToString
             Me.labRating.Text = .Information.Rating.ToString
             ' For example, settings present and editable show "Yes, Editable".
-            Me.labSettings.Text = If(.Settings Is Nothing, "None", "Yes") & f
+            Me.labSettings.Text = If(.Settings Is Nothing, "None", "Yes") & editableSuffix
             Me.labOptions.Text = CStr(IIf(.Options Is Nothing, "None", "Yes"))
             ' The pack's file and version, when the caller passes its container.
             If Me.PluginContainer IsNot Nothing Then

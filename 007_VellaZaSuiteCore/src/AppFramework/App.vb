@@ -928,10 +928,10 @@ Namespace AppFramework
         ''' <summary>
         ''' The idle component is passed on as sender, not this App.
         ''' </summary>
-        Private Sub systemIdleComponent_UserIdle(sender As Object, e As EventArgs) Handles userIdleComponent.UserIdle
+        Private Sub userIdleComponent_UserIdle(sender As Object, e As EventArgs) Handles userIdleComponent.UserIdle
             RaiseEvent UserIdle(sender, New UserIdleEventArgs())
         End Sub
-        Private Sub systemIdleComponent_UserWakeUp(sender As Object, e As EventArgs) Handles userIdleComponent.UserWakeUp
+        Private Sub userIdleComponent_UserWakeUp(sender As Object, e As EventArgs) Handles userIdleComponent.UserWakeUp
             RaiseEvent UserWakeUp(sender, New UserWakeUpEventArgs())
         End Sub
 
