@@ -28,8 +28,6 @@ Partial Public Class HTTP
                                               Optional userName As String = "",
                                               Optional password As String = "") As SendRequestResponse
 
-        Dim postData As String = request
-
         Dim responseData As String = ""
         Dim methodName As String = ""
 

@@ -448,9 +448,8 @@ Partial Friend Class Main
 	Private Sub lvwCategories_DoubleClick(sender As Object, e As EventArgs) Handles lvwCategories.DoubleClick
 		' Exit if double-click action is set to "No action"
 		If Core.Categories.Active Is Nothing Then Exit Sub
-		' A setting of 0 is "No action". Any action other than opening the folder opens the
-		' categories form.
-		If Common.Settings.Main.Categories.CategoryMouseDoubleClickAction = 0 Then Exit Sub
+		' Any action other than opening the folder opens the categories form.
+		If Common.Settings.Main.Categories.CategoryMouseDoubleClickAction = Category.CategoryAction.None Then Exit Sub
 		If Common.Settings.Main.Categories.CategoryMouseDoubleClickAction = Category.CategoryAction.OpenCategoryFolder Then ' Open the category folder
 			If Core.Categories.Active.Directory.IsEmpty() Then
 				Common.Gui.Status($"The selected ""{Core.Categories.Active.Name}"" category does not have a directory specified.", Common.Gui.StatusType.Warning)

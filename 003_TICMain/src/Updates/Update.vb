@@ -88,8 +88,7 @@ Friend Class Update
 	''' </summary>
 	Private Shared Function DoesAppMeetPluginVersionRequirements(ByVal updateItem As UpdateItem) As Boolean
 		If updateItem.RequiresMinAppVersion Is Nothing Then Return True
-		Dim pluginReqsMet As Boolean = My.Application.Info.Version >= updateItem.RequiresMinAppVersion
-		Return pluginReqsMet
+		Return My.Application.Info.Version >= updateItem.RequiresMinAppVersion
 	End Function
 
 	''' <summary>

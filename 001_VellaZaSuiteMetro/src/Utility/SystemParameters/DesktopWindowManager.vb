@@ -137,8 +137,7 @@ Public Class DesktopWindowManager
         Dim g() As Byte = BitConverter.GetBytes(pParams.ColorizationColor >> 8)
         Dim b() As Byte = BitConverter.GetBytes(pParams.ColorizationColor)
 
-        Dim rgb As System.Drawing.Color = System.Drawing.Color.FromArgb(BitConverter.GetBytes(255)(0), r(0), g(0), b(0))
-        Return rgb
+        Return System.Drawing.Color.FromArgb(BitConverter.GetBytes(255)(0), r(0), g(0), b(0))
     End Function
 
 
