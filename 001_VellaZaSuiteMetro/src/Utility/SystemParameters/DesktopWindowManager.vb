@@ -96,9 +96,9 @@ Public Class DesktopWindowManager
         As System.Drawing.Color
         If color2Perc < 0 OrElse color2Perc > 100 Then Throw New ArgumentOutOfRangeException("color2Perc")
         Return _
-            System.Drawing.Color.FromArgb(CInt(BlendColorChannel(color1.R, color2.R, color2Perc)),
-                           CInt(BlendColorChannel(color1.G, color2.G, color2Perc)),
-                           CInt(BlendColorChannel(color1.B, color2.B, color2Perc)))
+            System.Drawing.Color.FromArgb(BlendColorChannel(color1.R, color2.R, color2Perc),
+                           BlendColorChannel(color1.G, color2.G, color2Perc),
+                           BlendColorChannel(color1.B, color2.B, color2Perc))
     End Function
 
     Private Shared Function BlendColorChannel(ByVal channel1 As Double, ByVal channel2 As Double, _

@@ -221,7 +221,7 @@ Namespace Forms.Controls.Internal
                 Dim rampColor As Color
                 ' The gradient rectangle spans exactly Steps pixels, so column 0 is nearest
                 ' StartColor and the last column is nearest EndColor.
-                Using brsh As LinearGradientBrush = New LinearGradientBrush(New RectangleF(0.0!, 0.0!, CType(Me.Steps, Single), CType(bmp.Height, Single)), Me.StartColor, Me.EndColor, LinearGradientMode.Horizontal)
+                Using brsh As LinearGradientBrush = New LinearGradientBrush(New RectangleF(0.0!, 0.0!, Me.Steps, bmp.Height), Me.StartColor, Me.EndColor, LinearGradientMode.Horizontal)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         ' Cleared first so that partly transparent gradient colours are blended
                         ' over BackColor.
