@@ -3,8 +3,8 @@ Imports System.Net
 Imports TIC.Main
 
 ''' <summary>
-''' The Image Collector's backup and restore (T18), About (T19), Browser window (T20), Help links
-''' (T22) and crash reporting (T23), each from its menu or dialog through 003's code, on a portable
+''' The Image Collector's backup and restore, About, Browser window, Help links
+''' and crash reporting, each from its menu or dialog through 003's code, on a portable
 ''' program folder of its own. Archives go through the 7z stand-in, addresses to the xdg-open
 ''' stand-in (its log is read) and crash reports to the stand-in web server.
 ''' </summary>
@@ -99,7 +99,7 @@ Public Class AppJobsTests
         Return File.ReadAllLines(_opened)
     End Function
 
-    ' T18: settings, categories and icons go into a 7z archive; the restore puts them back in the
+    ' Settings, categories and icons go into a 7z archive; the restore puts them back in the
     ' data folder, stops the settings from being saved and restarts the program (Application.Restart,
     ' which refuses here because the tests run in an application domain of their own).
     <Fact>
@@ -140,7 +140,7 @@ Public Class AppJobsTests
         Assert.Equal(7, Common.Settings.Main.Network.DownloadThreads)
     End Sub
 
-    ' T18: a restore from a file that is not there stops at a message and restores nothing.
+    ' A restore from a file that is not there stops at a message and restores nothing.
     <Fact>
     Public Sub BackupRestore_MissingRestoreFile()
         Using form As New Forms.BackupRestore With {.ShowInTaskbar = False}
@@ -172,7 +172,7 @@ Public Class AppJobsTests
         End Try
     End Sub
 
-    ' T19: About shows the version (major.minor), each installed premium pack once, and opens its
+    ' About shows the version (major.minor), each installed premium pack once, and opens its
     ' links.
     <Fact>
     Public Sub About_VersionPremiumPacksAndLinks()
@@ -192,7 +192,7 @@ Public Class AppJobsTests
         Assert.Equal({"http://tic.software-author.example/", "http://tic.software-author.example/premium.php"}, Opened(2).OrderBy(Function(a) a))
     End Sub
 
-    ' T20: the documentation opens in the Browser window; bookmarks, Back, Forward and Home move
+    ' The documentation opens in the Browser window; bookmarks, Back, Forward and Home move
     ' between addresses; the change log goes to the same window, and asking for it again closes it.
     <Fact>
     Public Sub Browser_DocumentationBookmarksBackForwardHome()
@@ -225,7 +225,7 @@ Public Class AppJobsTests
         main.Dispose()
     End Sub
 
-    ' T22: the Help menu's on-the-web entries open their addresses in the system's browser.
+    ' The Help menu's on-the-web entries open their addresses in the system's browser.
     <Fact>
     Public Sub Help_OnTheWebEntriesOpenTheBrowser()
         Using main As New Forms.Main
@@ -239,7 +239,7 @@ Public Class AppJobsTests
                       "http://tic.example/", "http://tic.example/account/", "http://tic.example/premium.php"}, Opened(5).OrderBy(Function(a) a))
     End Sub
 
-    ' T23: with the program's crash reporting set up, an exception escaping a UI event shows the
+    ' With the program's crash reporting set up, an exception escaping a UI event shows the
     ' report dialog; Send report posts it to pique.example through the proxy, where the stand-in
     ' server stores it.
     <Fact>

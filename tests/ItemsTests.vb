@@ -45,7 +45,7 @@ Public Class ItemsTestService
 End Class
 
 ''' <summary>
-''' T3-T5 through the program's own code: the active service's items, their thumbnails fetched by
+''' Fetching, previewing and downloading through the program's own code: the active service's items, their thumbnails fetched by
 ''' the Executive's bots, the preview into the cache and the Viewer, and downloads into a
 ''' category or a chosen folder. The pictures come from a LocalServer; a missing one is a 404.
 ''' </summary>
@@ -134,7 +134,7 @@ Public Class ItemsTests
         Core.Items.SelectedItem = CType(_main.lvwItems.Items(0).Tag, Item)
     End Sub
 
-    ' T3: the items are queued for the bots; each thumbnail is fetched, sized to the settings and
+    ' The items are queued for the bots; each thumbnail is fetched, sized to the settings and
     ' listed under the group of its full picture's format. A second fetch replaces the list.
     <Fact>
     Public Sub Fetch_ThumbnailsListedByFormat()
@@ -156,7 +156,7 @@ Public Class ItemsTests
         Assert.Empty(Core.Items.List)
     End Sub
 
-    ' T4: Preview Selected downloads the full picture into the cache and shows it in the Viewer,
+    ' Preview Selected downloads the full picture into the cache and shows it in the Viewer,
     ' whatever the left button does.
     <Fact>
     Public Sub Preview_FullPictureCachedAndShown()
@@ -173,7 +173,7 @@ Public Class ItemsTests
         Assert.True(File.Exists(item.LocalFileName))
     End Sub
 
-    ' T4 error path: a picture the server doesn't have is reported in the status bar.
+    ' Error path: a picture the server doesn't have is reported in the status bar.
     <Fact>
     Public Sub Preview_NotFoundShownInStatus()
         ListAndSelect("missing.png")
@@ -184,7 +184,7 @@ Public Class ItemsTests
         Assert.Null(Common.Forms.Viewer)
     End Sub
 
-    ' T5: Download All files every listed item, resolved by its service, into the active category
+    ' Download All files every listed item, resolved by its service, into the active category
     ' and updates its count; a chosen folder (a category of its own, not listed) gets its file, the count stays.
     <Fact>
     Public Sub Download_ToCategoryAndToChosenFolder()

@@ -108,7 +108,7 @@ Public Class TicMainTests
         End Get
     End Property
 
-    ' T1: portable mode puts the data folder beside the program and first-run seeding copies the
+    ' Portable mode puts the data folder beside the program and first-run seeding copies the
     ' program's Icons, Plugins and Documentation there.
     <Fact>
     Public Sub StartUp_PortableModeSeedsDataFolder()
@@ -120,7 +120,7 @@ Public Class TicMainTests
         Assert.StartsWith("The Image Collector v", Common.Logging.Log(0).Text)
     End Sub
 
-    ' T1: the pack DLL that went missing from the data folder is copied again at the next start.
+    ' The pack DLL that went missing from the data folder is copied again at the next start.
     <Fact>
     Public Sub StartUp_BaselinePackIsEnsured()
         File.Delete(Path.Combine(Data, "Plugins", "Pack.Baseline.dll"))
@@ -128,7 +128,7 @@ Public Class TicMainTests
         Assert.True(File.Exists(Path.Combine(Data, "Plugins", "Pack.Baseline.dll")))
     End Sub
 
-    ' T1: with no settings file the defaults are used; a legacy Settings.xml is read, kept as a
+    ' With no settings file the defaults are used; a legacy Settings.xml is read, kept as a
     ' backup and saved as Settings.json.
     <Fact>
     Public Sub StartUp_LegacySettingsXmlIsMigrated()
@@ -149,7 +149,7 @@ Public Class TicMainTests
         Assert.True(File.Exists(Common.Locations.File.SettingsJson))
     End Sub
 
-    ' T2: the pack in Plugins is found, initialised with the host object, and its service is
+    ' The pack in Plugins is found, initialised with the host object, and its service is
     ' registered and can be looked up by Guid.
     <Fact>
     Public Sub Packs_ScanInitialiseAndLookUpService()
@@ -165,7 +165,7 @@ Public Class TicMainTests
         Assert.Null(Plugins.Handler.GetServiceByGuid("no such guid"))
     End Sub
 
-    ' T2: a second DLL holding a pack whose Guid is already loaded adds no second pack.
+    ' A second DLL holding a pack whose Guid is already loaded adds no second pack.
     <Fact>
     Public Sub Packs_SameGuidLoadedOnce()
         File.Copy(Path.Combine(Data, "Plugins", "Pack.Baseline.dll"), Path.Combine(Data, "Plugins", "Pack.Copy.dll"))
@@ -174,7 +174,7 @@ Public Class TicMainTests
         Assert.Single(Plugins.Handler.List)
     End Sub
 
-    ' T14: a pack marked for removal is kept in Plugins.json and deleted at the next start.
+    ' A pack marked for removal is kept in Plugins.json and deleted at the next start.
     <Fact>
     Public Sub Packs_MarkedForRemovalIsDeletedAtNextStart()
         Plugins.Handler.Scan()
@@ -189,7 +189,7 @@ Public Class TicMainTests
         Assert.Empty(Plugins.Handler.List)
     End Sub
 
-    ' T14: legacy Plugins.xml metadata is read and moved to Plugins.json.
+    ' Legacy Plugins.xml metadata is read and moved to Plugins.json.
     <Fact>
     Public Sub Packs_LegacyMetadataXmlIsMigrated()
         Dim serializer As New Xml.Serialization.XmlSerializer(GetType(List(Of Container)))
@@ -205,7 +205,7 @@ Public Class TicMainTests
         Assert.False(File.Exists(Common.Locations.File.PluginMetadataXml))
     End Sub
 
-    ' T8: a category folder with %TICDRIVE% is expanded; with item counts on (the default), the
+    ' A category folder with %TICDRIVE% is expanded; with item counts on (the default), the
     ' label counts the folder's files.
     <Fact>
     Public Sub Categories_FolderCodeAndItemCount()
@@ -224,7 +224,7 @@ Public Class TicMainTests
         Assert.False(New Category("Missing") With {.Directory = Path.Combine(_program, "none")}.DirectoryExists)
     End Sub
 
-    ' T8: legacy Categories.xml is migrated to Categories.json and the list is sorted by group,
+    ' Legacy Categories.xml is migrated to Categories.json and the list is sorted by group,
     ' then name; a save and load keeps the categories.
     <Fact>
     Public Sub Categories_LoadMigratesXmlAndSorts()
@@ -249,7 +249,7 @@ Public Class TicMainTests
         Assert.True(Core.Categories.List(1).IsDefault)
     End Sub
 
-    ' T9: the executive makes one bot per download thread.
+    ' The executive makes one bot per download thread.
     <Fact>
     Public Sub Bots_OnePerDownloadThread()
         Common.Settings.Load()
@@ -259,7 +259,7 @@ Public Class TicMainTests
         Core.Executive.Dispose()
     End Sub
 
-    ' T9: an item already waiting in the queue (same addresses) is not queued twice.
+    ' An item already waiting in the queue (same addresses) is not queued twice.
     <Fact>
     Public Sub Bots_QueueTakesAnItemOnce()
         Common.Settings.Load()
@@ -275,7 +275,7 @@ Public Class TicMainTests
         Core.Executive.ItemQueue.Clear()
     End Sub
 
-    ' T3 rule used by the services: empty addresses and those containing an ignore entry are skipped.
+    ' The rule used by the services: empty addresses and those containing an ignore entry are skipped.
     <Fact>
     Public Sub Services_IgnoredItems()
         Dim utility As New Plugins.TicSystemBackend.Utility
@@ -284,7 +284,7 @@ Public Class TicMainTests
         Assert.False(utility.IsIgnoredItem("http://host/images/cat.jpg", {"banner", "logo"}))
     End Sub
 
-    ' T10: log entries are written to Log.txt on exit, one tab-separated line each.
+    ' Log entries are written to Log.txt on exit, one tab-separated line each.
     <Fact>
     Public Sub Log_SavedToLogFile()
         Common.Logging.Add("Something went wrong.", Common.Logging.LogEntry.LogEntryType.Error)
@@ -294,7 +294,7 @@ Public Class TicMainTests
         Assert.EndsWith(vbTab & "Error" & vbTab & "Something went wrong.", lines.Last)
     End Sub
 
-    ' T11: options saved to Settings.json are there at the next load; a restore (DoNotSave)
+    ' Options saved to Settings.json are there at the next load; a restore (DoNotSave)
     ' keeps the file as it is.
     <Fact>
     Public Sub Options_SavedAndLoaded()
@@ -313,7 +313,7 @@ Public Class TicMainTests
         Assert.True(Common.Settings.Main.Gui.AlwaysOnTop)
     End Sub
 
-    ' T15: files with the same content among the enabled categories' folders are found.
+    ' Files with the same content among the enabled categories' folders are found.
     <Fact>
     Public Sub DupeChecker_FindsSameContent()
         Dim a = Directory.CreateDirectory(Path.Combine(_program, "A")).FullName
@@ -333,7 +333,7 @@ Public Class TicMainTests
         Assert.Equal({"1.jpg", "2.jpg"}, group.Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray)
     End Sub
 
-    ' T16: premium features show only when an installed pack is premium.
+    ' Premium features show only when an installed pack is premium.
     <Fact>
     Public Sub PremiumPack_InstalledOnlyWithPremiumPack()
         Plugins.Handler.Scan()
@@ -358,7 +358,7 @@ Public Class TicMainTests
         Return Common.Forms.Main
     End Function
 
-    ' T24: the window opens with the saved splitter distances, also that of a hidden categories
+    ' The window opens with the saved splitter distances, also that of a hidden categories
     ' list, and with both tool strip rows.
     <Fact>
     Public Sub MainWindow_SavedLayoutComesBack()
@@ -374,7 +374,7 @@ Public Class TicMainTests
         main.mnuFile_Exit.PerformClick()
     End Sub
 
-    ' T21: boss mode hides the lists and brings them back; the no-items placeholder stays off the
+    ' Boss mode hides the lists and brings them back; the no-items placeholder stays off the
     ' listed items.
     <Fact>
     Public Sub BossMode_TwiceBringsTheItemsBack()
@@ -388,7 +388,7 @@ Public Class TicMainTests
         main.mnuFile_Exit.PerformClick()
     End Sub
 
-    ' T24: on exit the pack metadata is written and the temporary downloads are removed.
+    ' On exit the pack metadata is written and the temporary downloads are removed.
     <Fact>
     Public Sub Exit_SavesMetadataAndCleansUp()
         Plugins.Handler.Scan()

@@ -113,7 +113,7 @@ Public Class UpdatesTests
         Assert.True(archive.Compress().Successful)
     End Sub
 
-    ' T17: Help > Check for Updates offers what is newer than the local documentation and packs (and
+    ' Help > Check for Updates offers what is newer than the local documentation and packs (and
     ' new items), shows the news; the Updater downloads them into Updates with their MD5 checked;
     ' the next start installs them with 7z; the News dialog marks the news read.
     <Fact>
@@ -155,7 +155,7 @@ Public Class UpdatesTests
         Assert.Equal("Plugins Installed/Updated", _messages.Last)
     End Sub
 
-    ' T17: a download whose MD5 differs from the update information is marked corrupted and removed.
+    ' A download whose MD5 differs from the update information is marked corrupted and removed.
     <Fact>
     Public Sub Updater_RefusesMd5Mismatch()
         ServeArchive("icons_2.0.0.0.t7z", "Icons", "dog.png")
@@ -175,7 +175,7 @@ Public Class UpdatesTests
         Assert.Empty(_messages)
     End Sub
 
-    ' T17: the automatic check runs only when the last one is N days old, and stamps its date.
+    ' The automatic check runs only when the last one is N days old, and stamps its date.
     <Fact>
     Public Sub StartupUpdateCheck_RunsAfterTheSetNumberOfDays()
         Common.Settings.Main.Startup.CheckForUpdatesDayFrequency = 7
