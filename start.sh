@@ -16,5 +16,5 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
   sleep 1
 fi
-cd 003_TICMain/src/bin/Debug/net48
+cd TIC.Main/src/bin/Debug/net48
 MONO_IOMAP=all http_proxy=http://127.0.0.1:$PORT PATH="$ROOT/stubs/XdgOpen/bin/Debug/net48:$PATH" exec mono TICMain.exe "$@"

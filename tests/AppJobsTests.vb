@@ -4,7 +4,7 @@ Imports TIC.Main
 
 ''' <summary>
 ''' The Image Collector's backup and restore, About, Browser window, Help links
-''' and crash reporting, each from its menu or dialog through 003's code, on a portable
+''' and crash reporting, each from its menu or dialog through TIC.Main's code, on a portable
 ''' program folder of its own. Archives go through the 7z stand-in, addresses to the xdg-open
 ''' stand-in (its log is read) and crash reports to the stand-in web server.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports VellaZa.Suite.Controls.ExtensionMethods
 Imports VellaZa.Suite.Controls.ExtensionMethodsStringEmpty
 
 ''' <summary>
-''' VellaZa.Suite.Controls (010): the rules the program's forms rely on. Runs under Xvfb.
+''' VellaZa.Suite.Controls: the rules the program's forms rely on. Runs under Xvfb.
 ''' </summary>
 Public Class ControlsTests
 

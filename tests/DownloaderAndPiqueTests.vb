@@ -5,7 +5,7 @@ Imports VellaZa.Suite.Network
 Imports VellaZa.Pique
 
 ''' <summary>
-''' HTTP.Downloader and HTTP.GoogleReverseImageSearch (002), PiqueExceptionHandler (004), each
+''' HTTP.Downloader and HTTP.GoogleReverseImageSearch (VellaZa.Suite.Network), PiqueExceptionHandler (VellaZa.Pique), each
 ''' against a LocalServer on 127.0.0.1.
 ''' </summary>
 Public Class DownloaderAndPiqueTests

@@ -5,7 +5,7 @@ Imports VellaZa.Suite.FileSystem
 Imports FS = VellaZa.Suite.FileSystem.IO
 
 ''' <summary>
-''' VellaZa.Suite.FileSystem (009): JSON and XML files, 7-Zip archives (through Debian's 7z),
+''' VellaZa.Suite.FileSystem: JSON and XML files, 7-Zip archives (through Debian's 7z),
 ''' folder copy and move, file searches and file names. Each test works in its own temporary folder.
 ''' </summary>
 Public Class FileSystemTests

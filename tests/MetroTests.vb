@@ -6,7 +6,7 @@ Imports MetroControls = VellaZa.Suite.Metro.Forms.Controls
 Imports FS = VellaZa.Suite.FileSystem.IO
 
 ''' <summary>
-''' VellaZa.Suite.Metro (001): theme subscriptions, the MetroForm shell and the three dialogs.
+''' VellaZa.Suite.Metro: theme subscriptions, the MetroForm shell and the three dialogs.
 ''' Runs under Xvfb; the backup test needs 7z on the PATH (p7zip-full).
 ''' </summary>
 Public Class MetroTests

@@ -53,7 +53,7 @@ Public Class BaselineServicesCollection
 End Class
 
 ''' <summary>
-''' The eight services of Pack.Baseline (008), each reading its site's pages from the stand-in.
+''' The eight services of Pack.Baseline, each reading its site's pages from the stand-in.
 ''' </summary>
 <Collection("BaselineServices")>
 Public Class BaselineServicesTests

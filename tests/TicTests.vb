@@ -59,7 +59,7 @@ Public Class TicTestService
 End Class
 
 ''' <summary>
-''' The Image Collector's own code (003) for start-up, packs, categories, bots, log, options, dupe
+''' The Image Collector's own code (TIC.Main) for start-up, packs, categories, bots, log, options, dupe
 ''' checker, premium packs and exit. Each test runs on a portable program folder of its own.
 ''' </summary>
 <Collection("TICMain")>

@@ -4,7 +4,7 @@ Imports System.Threading
 Imports TIC.Main
 
 ''' <summary>
-''' Updates and news (003 Updates, Updater, News, Locations.InstallUpdates) against the stand-in
+''' Updates and news (TIC.Main's Updates, Updater, News, Locations.InstallUpdates) against the stand-in
 ''' update server (stubs/StubServer) as the proxy, on a portable program folder of their own. The
 ''' program's dialogs are answered by a timer as a user would; a restart is never taken.
 ''' </summary>

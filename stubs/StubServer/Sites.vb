@@ -1,6 +1,6 @@
 ' Stand-in for the pages and pictures of the eight image sites that Pack.Baseline's services read:
 ' each page is built from the given pictures in the shape that service's parser reads (the XPath or
-' RSS in 008_PackBaselineServices), with a few items each parser's ignore list drops, and every
+' RSS in Pack.Baseline.Services), with a few items each parser's ignore list drops, and every
 ' thumbnail and full picture address on the pages is served (scaled and re-encoded to fit its name).
 
 Imports System.Collections.Concurrent
