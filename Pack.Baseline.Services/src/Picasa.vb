@@ -210,8 +210,6 @@ Public Class Picasa
             If thumbnailUrl IsNot Nothing AndAlso itemUrl IsNot Nothing Then
                 ReturnList.Add(New Item(thumbnailUrl, itemUrl, _serviceInformation.Guid))
                 counter += 1
-                thumbnailUrl = Nothing
-                itemUrl = Nothing
             End If
         Next
 

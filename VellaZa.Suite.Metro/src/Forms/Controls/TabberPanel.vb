@@ -63,17 +63,20 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Image)
             _watermarkImage = value
-            ' Only the processed copy is drawn: alpha first, then contrast and brightness.
-            If _watermarkImage IsNot Nothing Then
-                _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
-                _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
-            Else
-                _watermarkImageProcessed = Nothing
-            End If
-            Invalidate()
+            ProcessWatermark()
         End Set
     End Property
     Dim _watermarkImageProcessed As Image
+
+    ''' <summary>
+    ''' Only the processed copy is drawn: alpha is applied first, then contrast and brightness are
+    ''' applied to that result. Nothing without an image.
+    ''' </summary>
+    Private Sub ProcessWatermark()
+        _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
+        _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
+        Invalidate()
+    End Sub
 
     Dim _watermarkImageAlpha As Single = 1
     <Category(""), DefaultValue(1.0F), Description(""), Browsable(True)>
@@ -83,10 +86,7 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Single)
             _watermarkImageAlpha = value
-            ' Alpha is applied first, then contrast and brightness are applied to that result.
-            _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
-            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
-            Invalidate()
+            ProcessWatermark()
         End Set
     End Property
 
@@ -98,9 +98,7 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Single)
             _watermarkImageContrast = value
-            _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
-            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
-            Invalidate()
+            ProcessWatermark()
         End Set
     End Property
 
@@ -112,9 +110,7 @@ Public Class TabberPanel
         End Get
         Set(ByVal value As Single)
             _watermarkImageBrightness = value
-            _watermarkImageProcessed = Utility.Image.SetAlpha(_watermarkImage, _watermarkImageAlpha)
-            _watermarkImageProcessed = Utility.Image.SetBrightness(_watermarkImageProcessed, _watermarkImageContrast, _watermarkImageBrightness)
-            Invalidate()
+            ProcessWatermark()
         End Set
     End Property
 
