@@ -114,7 +114,7 @@ Public Class UpdatesTests
     End Sub
 
     ' Help > Check for Updates offers what is newer than the local documentation and packs (and
-    ' new items), shows the news; the Updater downloads them into Updates with their MD5 checked;
+    ' new items), shows the news; the Updater downloads them over https into Updates with their MD5 checked;
     ' the next start installs them with 7z; the News dialog marks the news read.
     <Fact>
     Public Sub CheckForUpdates_DownloadsAndNextStartInstalls()
@@ -124,9 +124,14 @@ Public Class UpdatesTests
         ServeArchive("Pack.Test_9.0.0.0.t7z", "Pack", "Pack.Test.dll")
         File.WriteAllText(Path.Combine(_updates, "Pack.Test_9.0.0.0.t7z.guid"), TestPackGuid)
         File.WriteAllText(Path.Combine(_updates, "news.txt"), "Version 1.5 of the manual.")
+        ' The stand-in logs a plain proxied request with its whole address, one through https by its path.
+        Dim requests As New StringWriter, output As TextWriter = Console.Out
+        Console.SetOut(TextWriter.Synchronized(requests))
 
         Common.Forms.Main.mnuHelp_CheckForUpdates.PerformClick()
         WaitForCheck()
+        Console.SetOut(output)
+        Assert.Contains("GET /downloads/updates/TheImageCollector/data_1.0.0.0.t7z 200", requests.ToString)
 
         Dim packVersion As String = GetType(TicTestPack).Assembly.GetName.Version.ToString
         Assert.Equal({"documentation 1.0.0 > 1.5.0", "Pack.Test " & packVersion & " > 9.0.0.0", "data - > 1.0.0.0"}, _rows)

@@ -1,9 +1,9 @@
-' Stand-in for the https side of the stood-in hosts (the update server's
-' https://updates.example/...): through the proxy the program asks "CONNECT updates.example:443",
+' Stand-in for the https side of the stood-in hosts (the update server's https://updates.example/...
+' and https://software.example/...): through the proxy the program asks "CONNECT updates.example:443",
 ' which HttpListener can't answer. The front takes the public port, answers the CONNECT, ends the
 ' TLS with the stand-in's own certificate, and hands the request(s) inside the tunnel, as it does
 ' plain proxy requests, unchanged to the HttpListener on an inner port (routing on the Host header).
-' The certificate for updates.example is made once with openssl into ~/.config/tic-stub-tls and
+' The certificate for both names is made once with openssl into ~/.config/tic-stub-tls and
 ' made trusted for Mono with "cert-sync --user" (no change to the program's certificate checks).
 
 Imports System.Net.Security
@@ -108,14 +108,15 @@ Public Class Front
     ''' </summary>
     Private Shared Function Certificate() As X509Certificate2
         Dim folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "tic-stub-tls")
-        If Not File.Exists(Path.Combine(folder, "stub.pfx")) Then
+        ' Named apart from an earlier certificate for updates.example alone, which Mono may still trust.
+        If Not File.Exists(Path.Combine(folder, "hosts.pfx")) Then
             Directory.CreateDirectory(folder)
-            Run(folder, "openssl", "req -x509 -newkey rsa:2048 -nodes -days 3650 -subj ""/CN=updates.example"" -addext ""subjectAltName=DNS:updates.example"" -keyout stub.key -out stub.pem")
-            Run(folder, "cert-sync", "--quiet --user stub.pem")
+            Run(folder, "openssl", "req -x509 -newkey rsa:2048 -nodes -days 3650 -subj ""/CN=TIC stand-in hosts"" -addext ""subjectAltName=DNS:updates.example,DNS:software.example"" -keyout hosts.key -out hosts.pem")
+            Run(folder, "cert-sync", "--quiet --user hosts.pem")
             ' Mono reads PKCS#12 with the older SHA1/3DES encryption only.
-            Run(folder, "openssl", "pkcs12 -export -in stub.pem -inkey stub.key -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -passout pass: -out stub.pfx")
+            Run(folder, "openssl", "pkcs12 -export -in hosts.pem -inkey hosts.key -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -passout pass: -out hosts.pfx")
         End If
-        Return New X509Certificate2(Path.Combine(folder, "stub.pfx"), "")
+        Return New X509Certificate2(Path.Combine(folder, "hosts.pfx"), "")
     End Function
 
     Private Shared Sub Run(folder As String, program As String, arguments As String)

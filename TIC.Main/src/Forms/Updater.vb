@@ -195,7 +195,7 @@ Class Updater
                     downloadPath = ""
 
                     If Not updateItem.File.Contains(":") Then
-                        downloadPath = "http://software.example/downloads/updates/TheImageCollector/"
+                        downloadPath = "https://software.example/downloads/updates/TheImageCollector/"
                     End If
 
                     downloadPath = downloadPath & updateItem.File
