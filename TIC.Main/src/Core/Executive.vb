@@ -57,12 +57,14 @@ Namespace Core
         ''' Items already queued are ignored, compared with Contains.
         ''' </summary>
         Friend Shared Sub Add(ByVal item As Plugins.Item)
-            If Not ItemQueue.Contains(item) Then
-                ' Add new item to the queue
-                ItemQueue.Add(item)
-                ' Initialize item processing
-                ProcessQueue(Nothing)
-            End If
+            SyncLock ItemQueue
+                If Not ItemQueue.Contains(item) Then
+                    ' Add new item to the queue
+                    ItemQueue.Add(item)
+                    ' Initialize item processing
+                    ProcessQueue(Nothing)
+                End If
+            End SyncLock
         End Sub
 
         ''' <summary>

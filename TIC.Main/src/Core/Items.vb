@@ -101,7 +101,9 @@ Namespace Core
                 If items(i).ThumbUrl.IsNotEmpty AndAlso items(i).ThumbUrl.Contains("|") Then items.RemoveAt(i)
             Next
 
-            Executive.ItemQueue.AddRange(items)
+            SyncLock Executive.ItemQueue
+                Executive.ItemQueue.AddRange(items)
+            End SyncLock
             Executive.ProcessQueue(Nothing)
 
         End Sub
