@@ -100,7 +100,13 @@ Partial Friend Class Main
                     Return
                 End If
 
-                Common.Gui.Status("Preparing: " & Path.GetFileName(Items.SelectedItem.FullUrl))
+                ' As for a preview, a URL with characters not valid in a path stops here.
+                Try
+                    Common.Gui.Status("Preparing: " & Path.GetFileName(Items.SelectedItem.FullUrl))
+                Catch ex As Exception
+                    Common.Gui.Status("Preparing: - Error in recieved filename -", Common.Gui.StatusType.Error)
+                    Return
+                End Try
                 ' A service may swap the listed item for a fuller one through GetItem.
                 ' Items.SelectedItem is replaced by the result, and Nothing aborts the action.
                 Dim itemService As IService = Handler.GetServiceByGuid(Items.SelectedItem.OwnerPluginGuid)
