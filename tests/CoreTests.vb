@@ -151,6 +151,79 @@ Public Class CoreTests
                 End Sub)
     End Sub
 
+    ' A plugin update (.afu in Updates) is installed by Initialize: its file goes to every
+    ' destination that the manifest lists, separated by "|".
+    <Fact>
+    Public Sub PluginUpdateReachesEachDestination()
+        WithApp(Sub(app)
+                    app.Settings.Application.EnablePlugins = ApplicationSettings.PluginModes.ScanInstantiateInitialize
+                    AddHandler app.AppPathsCreated,
+                        Sub(sender, e)
+                            Dim make As String = Directory.CreateDirectory(Path.Combine(app.Locations.Path.ApplicationData, "make")).FullName
+                            IO.File.WriteAllText(Path.Combine(make, "readme.txt"), "new")
+                            IO.File.WriteAllText(Path.Combine(make, "!AFDB.JSO"), "{""Name"": ""Readme"", ""Files"": [{""Name"": ""readme.txt"", ""Destination"": ""%PATH_APPDATA%/One/readme.txt|%PATH_APPDATA%/Two/readme.txt""}]}")
+                            Dim archive As New VellaZa.Suite.FileSystem.IO.File.Archive("7z") With {.Filename = Path.Combine(app.Locations.Path.Updates, "Readme.afu")}
+                            archive.Items.AddRange({Path.Combine(make, "!AFDB.JSO"), Path.Combine(make, "readme.txt")})
+                            Assert.True(archive.Compress().Successful)
+                            ' The archiver is otherwise Tools\7z.exe beside the program.
+                            app.Locations.File.GetType().GetField("_archiver", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(app.Locations.File, "7z")
+                        End Sub
+                    app.Initialize()
+                    For Each folder In {"One", "Two"}
+                        Assert.Equal("new", IO.File.ReadAllText(Path.Combine(app.Locations.Path.ApplicationData, folder, "readme.txt")))
+                    Next
+                    Assert.False(IO.File.Exists(Path.Combine(app.Locations.Path.Updates, "Readme.afu")))
+                End Sub)
+    End Sub
+
+    ' Portable mode set after start moves the data folder beside the program.
+    <Fact>
+    Public Sub PortableModeSetLaterTakesEffect()
+        WithApp(Sub(app)
+                    app.Initialize()
+                    Dim portableData As String = Path.Combine(app.Locations.Path.Application, "Settings")
+                    Try
+                        app.IsPortable = True
+                        Assert.True(app.IsPortable)
+                        Assert.Equal(portableData, app.Locations.Path.ApplicationData)
+                    Finally
+                        If Directory.Exists(portableData) Then Directory.Delete(portableData, True)
+                    End Try
+                End Sub)
+    End Sub
+
+    ' Minimising hides the main form to the tray only with HideToSystrayOnMinimise, and marks it
+    ' as in the tray, so that a left click on the icon brings it back. The icon takes the menu
+    ' given as ContextMenu.
+    <Fact>
+    Public Sub SystrayHidesAMinimisedFormOnlyWhenAsked()
+        WithApp(Sub(app)
+                    app.Initialize()
+                    app.Settings.System.RestartRequired = True
+                    app.Systray.Enabled = True
+                    Dim menu As New ContextMenuStrip
+                    app.Systray.ContextMenu = menu
+                    Assert.Same(menu, app.Systray.NotifyIcon.ContextMenuStrip)
+                    app.Systray.HideToSystrayOnMinimise = True
+                    Dim steps As New List(Of String)
+                    Dim form As New Form
+                    AddHandler form.Shown,
+                        Sub()
+                            app.Systray.HideToSystrayOnMinimise = False
+                            form.WindowState = FormWindowState.Minimized
+                            Application.DoEvents()
+                            steps.Add(form.Visible & " " & app.Systray.IsMainWindowInSystray)
+                            ' Without a window manager the form stays minimised; its Resize is raised again.
+                            app.Systray.HideToSystrayOnMinimise = True
+                            GetType(Form).GetMethod("OnResize", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {EventArgs.Empty})
+                            steps.Add(form.Visible & " " & app.Systray.IsMainWindowInSystray)
+                            form.Close()
+                        End Sub
+                    Assert.Throws(Of NotSupportedException)(Sub() app.Run(form))
+                    Assert.Equal({"True False", "False True"}, steps)
+                End Sub)
+    End Sub
+
     ' Exit restarts (refused in tests): Mono's Application.Exit quits later tests.
     <Fact>
     Public Sub PortsListenWhileTheAppRuns()

@@ -654,7 +654,7 @@ Namespace AppFramework
         Friend Sub SetupPaths(Optional isPortableModeChange As Boolean = False)
 
             ' Portable
-            _isPortable = (Me.Parameters.Contains("portable") OrElse Locations.File.Portable.ExistsOnDisk())
+            If Not isPortableModeChange Then _isPortable = (Me.Parameters.Contains("portable") OrElse Locations.File.Portable.ExistsOnDisk())
             ' Logged only at startup, not when the mode is changed later.
             If Not isPortableModeChange AndAlso _isPortable Then
                 AddLogEntryIfEnabled("Portable mode is enabled.", Logging.Levels.Debug, "Startup")

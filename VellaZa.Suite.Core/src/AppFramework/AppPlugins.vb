@@ -364,21 +364,24 @@ Namespace AppFramework
             For Each updateFile As Updates.File In db.Files
                 If Not updateFile.Enabled OrElse updateFile.Name.IsEmpty OrElse updateFile.Destination.IsEmpty Then Continue For
 
-                destination = InjectDestCodes(updateFile.Destination)
+                For Each dest In updateFile.Destination.Split("|"c)
+                    destination = InjectDestCodes(dest)
 
-                If Not updateFile.Extract Then
-                    If updateFile.RequiresPrevious AndAlso Not Exists(destination) Then Continue For
+                    If Not updateFile.Extract Then
+                        If updateFile.RequiresPrevious AndAlso Not Exists(destination) Then Continue For
 
-                    If Not Move(IO.Path.Combine(_parent.Locations.Path.UpdatesTemp, updateFile.Name), destination) Then
-                        _parent.AddLogEntryIfEnabled("Error moving """ & updateFile.Name & """ to " & destination & ".", Logging.Levels.Fatal, "Plugin") : result = False
+                        ' Copied, as one file may go to several destinations; UpdatesTemp is emptied afterwards.
+                        If Not Copy(IO.Path.Combine(_parent.Locations.Path.UpdatesTemp, updateFile.Name), destination) Then
+                            _parent.AddLogEntryIfEnabled("Error copying """ & updateFile.Name & """ to " & destination & ".", Logging.Levels.Fatal, "Plugin") : result = False
+                        End If
+                    Else
+                        Dim unpacker As New Archive(Parent.Locations.File.Archiver) With {.Filename = IO.Path.Combine(_parent.Locations.Path.UpdatesTemp, updateFile.Name), .DecompressionDestination = IO.Path.GetDirectoryName(destination)}
+                        If Not unpacker.Decompress Then
+                            _parent.AddLogEntryIfEnabled("Error decompressing """ & updateFile.Name & """: " & unpacker.OutputStandard, Logging.Levels.Fatal, "Plugin") : result = False
+                        End If
+
                     End If
-                Else
-                    Dim unpacker As New Archive(Parent.Locations.File.Archiver) With {.Filename = IO.Path.Combine(_parent.Locations.Path.UpdatesTemp, updateFile.Name), .DecompressionDestination = IO.Path.GetDirectoryName(destination)}
-                    If Not unpacker.Decompress Then
-                        _parent.AddLogEntryIfEnabled("Error decompressing """ & updateFile.Name & """: " & unpacker.OutputStandard, Logging.Levels.Fatal, "Plugin") : result = False
-                    End If
-
-                End If
+                Next
             Next
 
             If result Then Delete(infoPath)

@@ -201,8 +201,8 @@ Namespace AppFramework
         Private _contextMenu As System.Windows.Forms.ContextMenuStrip
         Private _hideToSystrayOnMinimise As Boolean
         ''' <summary>
-        ''' Only the IsMainWindowInSystray setter writes this. ShowWindow, HideWindow, ToggleWindow
-        ''' and the minimise handler leave it unchanged.
+        ''' Only the IsMainWindowInSystray setter writes this, also for the minimise handler.
+        ''' ShowWindow, HideWindow and ToggleWindow leave it unchanged.
         ''' </summary>
         Private _isMainWindowInSystray As Boolean
         ''' <summary>
@@ -391,7 +391,7 @@ Namespace AppFramework
             Set(value As System.Windows.Forms.ContextMenuStrip)
                 _contextMenu = value
                 If _notifyIcon Is Nothing Then Return
-                _notifyIcon.ContextMenuStrip = _contextMenuStrip
+                _notifyIcon.ContextMenuStrip = _contextMenu
             End Set
         End Property
 
@@ -407,8 +407,7 @@ Namespace AppFramework
                 Return _hideToSystrayOnMinimise
             End Get
             Set(value As Boolean)
-                ' Read only when the icon is left-clicked. Form_Resize hides a minimised main form
-                ' whether or not this is set.
+                ' Read when the icon is left-clicked and when the main form is minimised.
                 _hideToSystrayOnMinimise = value
             End Set
         End Property
@@ -465,7 +464,7 @@ Namespace AppFramework
         ''' <summary>
         ''' Minimises before hiding, so ShowWindow's restore to Normal takes effect later, then
         ''' raises the event with True. Assigning Minimized raises Resize, so with SetMainForm's
-        ''' handler attached, Form_Resize calls back into this method.
+        ''' handler attached and HideToSystrayOnMinimise set, Form_Resize calls back into this method.
         ''' </summary>
         Public Sub HideWindow()
             If _parent.MainForm Is Nothing Then Throw New InvalidOperationException("The MainForm property must not be null (Nothing in Visual Basic). Please set it before calling this method.")
@@ -558,8 +557,8 @@ Namespace AppFramework
         ''' Resize fires for every size change, so only the change to minimised is acted on.
         ''' </summary>
         Private Sub Form_Resize(sender As Object, e As EventArgs)
-            If _mainForm.WindowState <> FormWindowState.Minimized Then Return
-            HideWindow()
+            If _mainForm.WindowState <> FormWindowState.Minimized OrElse Not _hideToSystrayOnMinimise Then Return
+            IsMainWindowInSystray = True
         End Sub
 
         Private Sub AddHandlers()
