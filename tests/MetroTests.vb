@@ -75,6 +75,10 @@ Public Class MetroTests
     <Fact>
     Public Sub AccentChangeNotifiesSubscriptionsUntilRemoved()
         Dim kept As New CountingSubscriber(), removed As New CountingSubscriber()
+        ' A disposed label is no longer notified.
+        Dim label As New MetroControls.MetroLabel(), labelNotified As Integer
+        AddHandler Member(Of MetroBackend.Subscription)(label, "Subscription").PropertyChanged, Sub(e) labelNotified += 1
+        label.Dispose()
         MetroBackend.AddSubscription(kept.Subscription)
         MetroBackend.AddSubscription(removed.Subscription)
         MetroBackend.RemoveSubscription(removed.Subscription)
@@ -85,6 +89,7 @@ Public Class MetroTests
             MetroBackend.ActiveTheme.Colors.Accent = Color.Crimson
             Assert.Equal(1, kept.Count)
             Assert.Equal(0, removed.Count)
+            Assert.Equal(0, labelNotified)
             Assert.Equal(Color.Crimson, MetroBackend.ActiveTheme.Colors.Accent)
         Finally
             MetroBackend.RemoveSubscription(kept.Subscription)
@@ -135,7 +140,7 @@ Public Class MetroTests
     End Sub
 
     <Fact>
-    Public Sub TabberSkipsUnavailableTabsAndCanBeCleared()
+    Public Sub TabberSkipsUnavailableTabsLeavesAnUnsetWatermarkOffsetAndCanBeCleared()
         Using form As New ProbeForm() With {.ShowInTaskbar = False}
             Dim tabber As New MetroControls.Tabber()
             For Each name In {"a", "b", "c", "d"}
@@ -148,6 +153,13 @@ Public Class MetroTests
             tabber.SelectedTab = tabber.Tabs(3)
             tabber.SelectPreviousTab()
             Assert.Same(tabber.Tabs(0), tabber.SelectedTab)
+            ' A tab's offset reaches the form unless it holds Tabber's not-set markers.
+            tabber.Tabs(0).WatermarkImageOffset = New Point(7, 8)
+            tabber.Tabs(3).WatermarkImageOffset = New Point(-9549, -9829)
+            tabber.SelectedTab = tabber.Tabs(0)
+            Assert.Equal(New Point(7, 8), form.WatermarkImageOffset)
+            tabber.SelectedTab = tabber.Tabs(3)
+            Assert.Equal(New Point(7, 8), form.WatermarkImageOffset)
             tabber.SelectedTab = Nothing
             Assert.Null(tabber.SelectedTab)
         End Using

@@ -5,6 +5,7 @@ Namespace Forms.Controls
 
         <System.Diagnostics.DebuggerNonUserCode()>
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            MetroBackend.RemoveSubscription(Subscription)
             Try
                 If disposing AndAlso components IsNot Nothing Then
                     components.Dispose()

@@ -126,15 +126,10 @@ Namespace Forms.Controls
                     MetroForm.WatermarkImage = _selectedTab.WatermarkImage
 
                     ' An offset is applied as given only when neither coordinate equals its
-                    ' marker.
+                    ' marker; otherwise the form's offset is left alone.
                     If _selectedTab.WatermarkImageOffset.X <> WATERMARK_OFFSET_NOTSET_X AndAlso _selectedTab.WatermarkImageOffset.Y <> WATERMARK_OFFSET_NOTSET_Y Then
                         ' The Tab has been asked to handle the watermark offset, so oblige
                         MetroForm.WatermarkImageOffset = _selectedTab.WatermarkImageOffset
-                    Else
-                        ' The Tab has been asked to ignore the watermark offset , so only change if necessary
-                        If MetroForm.WatermarkImageOffset <> _selectedTab.WatermarkImageOffset Then
-                            MetroForm.WatermarkImageOffset = _selectedTab.WatermarkImageOffset
-                        End If
                     End If
 
                 End If
